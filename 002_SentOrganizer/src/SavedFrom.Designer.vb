@@ -1,0 +1,158 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class SavedFrom
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.cmdCancel = New C1.Win.C1Input.C1Button()
+        Me.cmdOk = New C1.Win.C1Input.C1Button()
+        Me.frameNewOutlookFolder = New System.Windows.Forms.GroupBox()
+        Me.lblNewOutlookFolderHolds = New C1.Win.C1SuperTooltip.C1SuperLabel()
+        Me.lblTitleFolderHolds = New C1.Win.C1SuperTooltip.C1SuperLabel()
+        Me.lblNewOutlookFolderParent = New C1.Win.C1SuperTooltip.C1SuperLabel()
+        Me.lblTitleParent = New C1.Win.C1SuperTooltip.C1SuperLabel()
+        Me.txtNewOutlookFolderName = New C1.Win.C1Input.C1TextBox()
+        Me.lblTitleFolderName = New C1.Win.C1SuperTooltip.C1SuperLabel()
+        Me.frameNewOutlookFolder.SuspendLayout()
+        CType(Me.txtNewOutlookFolderName, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'cmdCancel
+        '
+        Me.cmdCancel.Location = New System.Drawing.Point(206, 166)
+        Me.cmdCancel.Name = "cmdCancel"
+        Me.cmdCancel.Size = New System.Drawing.Size(82, 22)
+        Me.cmdCancel.TabIndex = 7
+        Me.cmdCancel.Text = "&Cancel"
+        Me.cmdCancel.UseVisualStyleBackColor = True
+        Me.cmdCancel.VisualStyleBaseStyle = C1.Win.C1Input.VisualStyle.Office2007Blue
+        '
+        'cmdOk
+        '
+        Me.cmdOk.DialogResult = System.Windows.Forms.DialogResult.OK
+        Me.cmdOk.Location = New System.Drawing.Point(108, 166)
+        Me.cmdOk.Name = "cmdOk"
+        Me.cmdOk.Size = New System.Drawing.Size(82, 22)
+        Me.cmdOk.TabIndex = 6
+        Me.cmdOk.Text = "&Ok"
+        Me.cmdOk.UseVisualStyleBackColor = True
+        Me.cmdOk.VisualStyleBaseStyle = C1.Win.C1Input.VisualStyle.Office2007Blue
+        '
+        'frameNewOutlookFolder
+        '
+        Me.frameNewOutlookFolder.Controls.Add(Me.cmdCancel)
+        Me.frameNewOutlookFolder.Controls.Add(Me.cmdOk)
+        Me.frameNewOutlookFolder.Controls.Add(Me.lblNewOutlookFolderHolds)
+        Me.frameNewOutlookFolder.Controls.Add(Me.lblTitleFolderHolds)
+        Me.frameNewOutlookFolder.Controls.Add(Me.lblNewOutlookFolderParent)
+        Me.frameNewOutlookFolder.Controls.Add(Me.lblTitleParent)
+        Me.frameNewOutlookFolder.Controls.Add(Me.txtNewOutlookFolderName)
+        Me.frameNewOutlookFolder.Controls.Add(Me.lblTitleFolderName)
+        Me.frameNewOutlookFolder.ForeColor = System.Drawing.Color.Black
+        Me.frameNewOutlookFolder.Location = New System.Drawing.Point(66, 94)
+        Me.frameNewOutlookFolder.Name = "frameNewOutlookFolder"
+        Me.frameNewOutlookFolder.Size = New System.Drawing.Size(312, 212)
+        Me.frameNewOutlookFolder.TabIndex = 1
+        Me.frameNewOutlookFolder.TabStop = False
+        Me.frameNewOutlookFolder.Text = "New Outlook Folder"
+        '
+        'lblNewOutlookFolderHolds
+        '
+        Me.lblNewOutlookFolderHolds.ForeColor = System.Drawing.Color.Black
+        Me.lblNewOutlookFolderHolds.Location = New System.Drawing.Point(124, 126)
+        Me.lblNewOutlookFolderHolds.Name = "lblNewOutlookFolderHolds"
+        Me.lblNewOutlookFolderHolds.Size = New System.Drawing.Size(164, 18)
+        Me.lblNewOutlookFolderHolds.TabIndex = 5
+        Me.lblNewOutlookFolderHolds.Text = "Mail Items"
+        Me.lblNewOutlookFolderHolds.UseMnemonic = True
+        '
+        'lblTitleFolderHolds
+        '
+        Me.lblTitleFolderHolds.ForeColor = System.Drawing.Color.Black
+        Me.lblTitleFolderHolds.Location = New System.Drawing.Point(26, 126)
+        Me.lblTitleFolderHolds.Name = "lblTitleFolderHolds"
+        Me.lblTitleFolderHolds.Size = New System.Drawing.Size(88, 20)
+        Me.lblTitleFolderHolds.TabIndex = 4
+        Me.lblTitleFolderHolds.Text = "Folder holds:"
+        Me.lblTitleFolderHolds.UseMnemonic = True
+        '
+        'lblNewOutlookFolderParent
+        '
+        Me.lblNewOutlookFolderParent.ForeColor = System.Drawing.Color.Black
+        Me.lblNewOutlookFolderParent.Location = New System.Drawing.Point(124, 100)
+        Me.lblNewOutlookFolderParent.Name = "lblNewOutlookFolderParent"
+        Me.lblNewOutlookFolderParent.Size = New System.Drawing.Size(164, 20)
+        Me.lblNewOutlookFolderParent.TabIndex = 3
+        Me.lblNewOutlookFolderParent.Text = "Personal Folders"
+        Me.lblNewOutlookFolderParent.UseMnemonic = True
+        '
+        'lblTitleParent
+        '
+        Me.lblTitleParent.ForeColor = System.Drawing.Color.Black
+        Me.lblTitleParent.Location = New System.Drawing.Point(26, 100)
+        Me.lblTitleParent.Name = "lblTitleParent"
+        Me.lblTitleParent.Size = New System.Drawing.Size(88, 20)
+        Me.lblTitleParent.TabIndex = 2
+        Me.lblTitleParent.Text = "Folder's parent:"
+        Me.lblTitleParent.UseMnemonic = True
+        '
+        'txtNewOutlookFolderName
+        '
+        Me.txtNewOutlookFolderName.Location = New System.Drawing.Point(22, 58)
+        Me.txtNewOutlookFolderName.Name = "txtNewOutlookFolderName"
+        Me.txtNewOutlookFolderName.Size = New System.Drawing.Size(272, 20)
+        Me.txtNewOutlookFolderName.TabIndex = 1
+        Me.txtNewOutlookFolderName.Tag = Nothing
+        Me.txtNewOutlookFolderName.TextDetached = True
+        '
+        'lblTitleFolderName
+        '
+        Me.lblTitleFolderName.ForeColor = System.Drawing.Color.Black
+        Me.lblTitleFolderName.Location = New System.Drawing.Point(20, 36)
+        Me.lblTitleFolderName.Name = "lblTitleFolderName"
+        Me.lblTitleFolderName.Size = New System.Drawing.Size(248, 22)
+        Me.lblTitleFolderName.TabIndex = 0
+        Me.lblTitleFolderName.Text = "What is the name of this new folder?"
+        Me.lblTitleFolderName.UseMnemonic = True
+        '
+        'SavedFrom
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(444, 401)
+        Me.Controls.Add(Me.frameNewOutlookFolder)
+        Me.Name = "SavedFrom"
+        Me.Text = "SavedFrom"
+        Me.frameNewOutlookFolder.ResumeLayout(False)
+        CType(Me.txtNewOutlookFolderName, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents cmdCancel As C1.Win.C1Input.C1Button
+    Friend WithEvents cmdOk As C1.Win.C1Input.C1Button
+    Friend WithEvents frameNewOutlookFolder As System.Windows.Forms.GroupBox
+    Friend WithEvents lblNewOutlookFolderHolds As C1.Win.C1SuperTooltip.C1SuperLabel
+    Friend WithEvents lblTitleFolderHolds As C1.Win.C1SuperTooltip.C1SuperLabel
+    Friend WithEvents lblNewOutlookFolderParent As C1.Win.C1SuperTooltip.C1SuperLabel
+    Friend WithEvents lblTitleParent As C1.Win.C1SuperTooltip.C1SuperLabel
+    Friend WithEvents txtNewOutlookFolderName As C1.Win.C1Input.C1TextBox
+    Friend WithEvents lblTitleFolderName As C1.Win.C1SuperTooltip.C1SuperLabel
+End Class

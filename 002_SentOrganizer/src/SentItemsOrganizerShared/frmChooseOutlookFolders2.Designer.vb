@@ -1,0 +1,481 @@
+Namespace SentItemsOrganizerShared
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmChooseOutlookFolders2
+    Inherits System.Windows.Forms.Form
+#Region "Windows Form Designer generated code "
+	<System.Diagnostics.DebuggerNonUserCode()> Public Sub New()
+		MyBase.New()
+		'This call is required by the Windows Form Designer.
+		InitializeComponent()
+	End Sub
+	'Form overrides dispose to clean up the component list.
+	<System.Diagnostics.DebuggerNonUserCode()> Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
+		If Disposing Then
+			If Not components Is Nothing Then
+				components.Dispose()
+			End If
+		End If
+		MyBase.Dispose(Disposing)
+	End Sub
+	'Required by the Windows Form Designer
+	Private components As System.ComponentModel.IContainer
+	Public ToolTip1 As System.Windows.Forms.ToolTip
+	Public WithEvents cmdOk As System.Windows.Forms.Button
+	Public WithEvents cmdCancel As System.Windows.Forms.Button
+	Public WithEvents cmdNewFolder As System.Windows.Forms.Button
+	Public WithEvents cmdDeleteTheEmail As System.Windows.Forms.Button
+	Public WithEvents txtMRUFolder2 As System.Windows.Forms.TextBox
+	Public WithEvents chkShowRights As System.Windows.Forms.CheckBox
+	Public WithEvents txtMRUFolder15 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder13 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder14 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder12 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder10 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder11 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder9 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder7 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder8 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder6 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder4 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder5 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder3 As System.Windows.Forms.TextBox
+	Public WithEvents txtMRUFolder1 As System.Windows.Forms.TextBox
+	Public WithEvents Picture1 As System.Windows.Forms.Panel
+	Public WithEvents Frame1 As System.Windows.Forms.GroupBox
+	Public WithEvents txtSubject As System.Windows.Forms.TextBox
+	Public WithEvents txtEmailTo As System.Windows.Forms.TextBox
+    Public WithEvents TreeView1 As System.Windows.Forms.TreeView
+    Public WithEvents ImageList1 As System.Windows.Forms.ImageList
+	Public WithEvents lblTo As System.Windows.Forms.Label
+	Public WithEvents lblSubject As System.Windows.Forms.Label
+	'NOTE: The following procedure is required by the Windows Form Designer
+	'It can be modified using the Windows Form Designer.
+	'Do not modify it using the code editor.
+	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+		Me.components = New System.ComponentModel.Container
+		Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmChooseOutlookFolders2))
+		Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
+		Me.cmdOk = New System.Windows.Forms.Button
+		Me.cmdCancel = New System.Windows.Forms.Button
+		Me.cmdNewFolder = New System.Windows.Forms.Button
+		Me.cmdDeleteTheEmail = New System.Windows.Forms.Button
+		Me.Frame1 = New System.Windows.Forms.GroupBox
+		Me.Picture1 = New System.Windows.Forms.Panel
+		Me.txtMRUFolder2 = New System.Windows.Forms.TextBox
+		Me.chkShowRights = New System.Windows.Forms.CheckBox
+		Me.txtMRUFolder15 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder13 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder14 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder12 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder10 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder11 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder9 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder7 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder8 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder6 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder4 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder5 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder3 = New System.Windows.Forms.TextBox
+		Me.txtMRUFolder1 = New System.Windows.Forms.TextBox
+		Me.txtSubject = New System.Windows.Forms.TextBox
+		Me.txtEmailTo = New System.Windows.Forms.TextBox
+        Me.TreeView1 = New System.Windows.Forms.TreeView
+        Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
+		Me.lblTo = New System.Windows.Forms.Label
+		Me.lblSubject = New System.Windows.Forms.Label
+		Me.Frame1.SuspendLayout()
+		Me.Picture1.SuspendLayout()
+		Me.SuspendLayout()
+		Me.cmdOk.BackColor = System.Drawing.SystemColors.Control
+		Me.cmdOk.Cursor = System.Windows.Forms.Cursors.Default
+		Me.cmdOk.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.cmdOk.ForeColor = System.Drawing.SystemColors.ControlText
+		Me.cmdOk.Location = New System.Drawing.Point(640, 478)
+		Me.cmdOk.Name = "cmdOk"
+		Me.cmdOk.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.cmdOk.Size = New System.Drawing.Size(128, 24)
+		Me.cmdOk.TabIndex = 9
+		Me.cmdOk.Text = "&OK"
+		Me.cmdOk.UseVisualStyleBackColor = False
+		Me.cmdCancel.BackColor = System.Drawing.SystemColors.Control
+		Me.cmdCancel.Cursor = System.Windows.Forms.Cursors.Default
+		Me.cmdCancel.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.cmdCancel.ForeColor = System.Drawing.SystemColors.ControlText
+		Me.cmdCancel.Location = New System.Drawing.Point(640, 513)
+		Me.cmdCancel.Name = "cmdCancel"
+		Me.cmdCancel.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.cmdCancel.Size = New System.Drawing.Size(129, 24)
+		Me.cmdCancel.TabIndex = 8
+		Me.cmdCancel.Text = "&Cancel"
+		Me.cmdCancel.UseVisualStyleBackColor = False
+		Me.cmdNewFolder.BackColor = System.Drawing.SystemColors.Control
+		Me.cmdNewFolder.Cursor = System.Windows.Forms.Cursors.Default
+		Me.cmdNewFolder.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.cmdNewFolder.ForeColor = System.Drawing.SystemColors.ControlText
+		Me.cmdNewFolder.Location = New System.Drawing.Point(350, 514)
+		Me.cmdNewFolder.Name = "cmdNewFolder"
+		Me.cmdNewFolder.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.cmdNewFolder.Size = New System.Drawing.Size(130, 24)
+		Me.cmdNewFolder.TabIndex = 7
+		Me.cmdNewFolder.Text = "&New Folder..."
+		Me.cmdNewFolder.UseVisualStyleBackColor = False
+		Me.cmdDeleteTheEmail.BackColor = System.Drawing.SystemColors.Control
+		Me.cmdDeleteTheEmail.Cursor = System.Windows.Forms.Cursors.Default
+		Me.cmdDeleteTheEmail.DialogResult = System.Windows.Forms.DialogResult.Cancel
+		Me.cmdDeleteTheEmail.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.cmdDeleteTheEmail.ForeColor = System.Drawing.SystemColors.ControlText
+		Me.cmdDeleteTheEmail.Location = New System.Drawing.Point(350, 478)
+		Me.cmdDeleteTheEmail.Name = "cmdDeleteTheEmail"
+		Me.cmdDeleteTheEmail.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.cmdDeleteTheEmail.Size = New System.Drawing.Size(129, 24)
+		Me.cmdDeleteTheEmail.TabIndex = 6
+		Me.cmdDeleteTheEmail.Text = "&Delete The Email"
+		Me.cmdDeleteTheEmail.UseVisualStyleBackColor = False
+		Me.Frame1.BackColor = System.Drawing.SystemColors.Control
+		Me.Frame1.Controls.Add(Me.Picture1)
+		Me.Frame1.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.Frame1.ForeColor = System.Drawing.SystemColors.ControlText
+		Me.Frame1.Location = New System.Drawing.Point(352, 57)
+		Me.Frame1.Name = "Frame1"
+		Me.Frame1.Padding = New System.Windows.Forms.Padding(0)
+		Me.Frame1.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.Frame1.Size = New System.Drawing.Size(419, 382)
+		Me.Frame1.TabIndex = 5
+		Me.Frame1.TabStop = False
+		Me.Frame1.Text = "Recently Used Folders (double click to select)"
+        Me.Picture1.BackColor = System.Drawing.SystemColors.Control
+        Me.Picture1.Controls.Add(Me.txtMRUFolder2)
+        Me.Picture1.Controls.Add(Me.chkShowRights)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder15)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder13)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder14)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder12)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder10)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder11)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder9)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder7)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder8)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder6)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder4)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder5)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder3)
+        Me.Picture1.Controls.Add(Me.txtMRUFolder1)
+        Me.Picture1.Cursor = System.Windows.Forms.Cursors.Default
+        Me.Picture1.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Picture1.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.Picture1.Location = New System.Drawing.Point(2, 12)
+        Me.Picture1.Name = "Picture1"
+        Me.Picture1.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.Picture1.Size = New System.Drawing.Size(413, 366)
+        Me.Picture1.TabIndex = 10
+        Me.Picture1.TabStop = True
+		Me.txtMRUFolder2.AcceptsReturn = True
+		Me.txtMRUFolder2.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder2.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder2.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder2.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder2.Location = New System.Drawing.Point(1, 26)
+		Me.txtMRUFolder2.MaxLength = 0
+		Me.txtMRUFolder2.Name = "txtMRUFolder2"
+		Me.txtMRUFolder2.ReadOnly = True
+		Me.txtMRUFolder2.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder2.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder2.TabIndex = 26
+		Me.txtMRUFolder2.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.chkShowRights.BackColor = System.Drawing.SystemColors.Control
+		Me.chkShowRights.Cursor = System.Windows.Forms.Cursors.Default
+		Me.chkShowRights.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.chkShowRights.ForeColor = System.Drawing.SystemColors.ControlText
+		Me.chkShowRights.Location = New System.Drawing.Point(173, 337)
+		Me.chkShowRights.Name = "chkShowRights"
+		Me.chkShowRights.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.chkShowRights.Size = New System.Drawing.Size(239, 15)
+		Me.chkShowRights.TabIndex = 25
+		Me.chkShowRights.Text = "Show right hand side of above folder paths"
+		Me.chkShowRights.UseVisualStyleBackColor = False
+		Me.txtMRUFolder15.AcceptsReturn = True
+		Me.txtMRUFolder15.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder15.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder15.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder15.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder15.Location = New System.Drawing.Point(1, 311)
+		Me.txtMRUFolder15.MaxLength = 0
+		Me.txtMRUFolder15.Name = "txtMRUFolder15"
+		Me.txtMRUFolder15.ReadOnly = True
+		Me.txtMRUFolder15.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder15.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder15.TabIndex = 24
+		Me.txtMRUFolder15.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder13.AcceptsReturn = True
+		Me.txtMRUFolder13.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder13.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder13.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder13.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder13.Location = New System.Drawing.Point(1, 267)
+		Me.txtMRUFolder13.MaxLength = 0
+		Me.txtMRUFolder13.Name = "txtMRUFolder13"
+		Me.txtMRUFolder13.ReadOnly = True
+		Me.txtMRUFolder13.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder13.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder13.TabIndex = 23
+		Me.txtMRUFolder13.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder14.AcceptsReturn = True
+		Me.txtMRUFolder14.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder14.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder14.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder14.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder14.Location = New System.Drawing.Point(1, 289)
+		Me.txtMRUFolder14.MaxLength = 0
+		Me.txtMRUFolder14.Name = "txtMRUFolder14"
+		Me.txtMRUFolder14.ReadOnly = True
+		Me.txtMRUFolder14.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder14.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder14.TabIndex = 22
+		Me.txtMRUFolder14.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder12.AcceptsReturn = True
+		Me.txtMRUFolder12.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder12.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder12.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder12.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder12.Location = New System.Drawing.Point(1, 245)
+		Me.txtMRUFolder12.MaxLength = 0
+		Me.txtMRUFolder12.Name = "txtMRUFolder12"
+		Me.txtMRUFolder12.ReadOnly = True
+		Me.txtMRUFolder12.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder12.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder12.TabIndex = 21
+		Me.txtMRUFolder12.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder10.AcceptsReturn = True
+		Me.txtMRUFolder10.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder10.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder10.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder10.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder10.Location = New System.Drawing.Point(1, 201)
+		Me.txtMRUFolder10.MaxLength = 0
+		Me.txtMRUFolder10.Name = "txtMRUFolder10"
+		Me.txtMRUFolder10.ReadOnly = True
+		Me.txtMRUFolder10.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder10.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder10.TabIndex = 20
+		Me.txtMRUFolder10.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder11.AcceptsReturn = True
+		Me.txtMRUFolder11.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder11.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder11.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder11.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder11.Location = New System.Drawing.Point(1, 223)
+		Me.txtMRUFolder11.MaxLength = 0
+		Me.txtMRUFolder11.Name = "txtMRUFolder11"
+		Me.txtMRUFolder11.ReadOnly = True
+		Me.txtMRUFolder11.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder11.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder11.TabIndex = 19
+		Me.txtMRUFolder11.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder9.AcceptsReturn = True
+		Me.txtMRUFolder9.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder9.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder9.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder9.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder9.Location = New System.Drawing.Point(1, 179)
+		Me.txtMRUFolder9.MaxLength = 0
+		Me.txtMRUFolder9.Name = "txtMRUFolder9"
+		Me.txtMRUFolder9.ReadOnly = True
+		Me.txtMRUFolder9.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder9.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder9.TabIndex = 18
+		Me.txtMRUFolder9.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder7.AcceptsReturn = True
+		Me.txtMRUFolder7.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder7.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder7.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder7.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder7.Location = New System.Drawing.Point(1, 135)
+		Me.txtMRUFolder7.MaxLength = 0
+		Me.txtMRUFolder7.Name = "txtMRUFolder7"
+		Me.txtMRUFolder7.ReadOnly = True
+		Me.txtMRUFolder7.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder7.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder7.TabIndex = 17
+		Me.txtMRUFolder7.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder8.AcceptsReturn = True
+		Me.txtMRUFolder8.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder8.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder8.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder8.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder8.Location = New System.Drawing.Point(1, 157)
+		Me.txtMRUFolder8.MaxLength = 0
+		Me.txtMRUFolder8.Name = "txtMRUFolder8"
+		Me.txtMRUFolder8.ReadOnly = True
+		Me.txtMRUFolder8.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder8.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder8.TabIndex = 16
+		Me.txtMRUFolder8.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder6.AcceptsReturn = True
+		Me.txtMRUFolder6.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder6.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder6.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder6.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder6.Location = New System.Drawing.Point(1, 114)
+		Me.txtMRUFolder6.MaxLength = 0
+		Me.txtMRUFolder6.Name = "txtMRUFolder6"
+		Me.txtMRUFolder6.ReadOnly = True
+		Me.txtMRUFolder6.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder6.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder6.TabIndex = 15
+		Me.txtMRUFolder6.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder4.AcceptsReturn = True
+		Me.txtMRUFolder4.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder4.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder4.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder4.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder4.Location = New System.Drawing.Point(1, 70)
+		Me.txtMRUFolder4.MaxLength = 0
+		Me.txtMRUFolder4.Name = "txtMRUFolder4"
+		Me.txtMRUFolder4.ReadOnly = True
+		Me.txtMRUFolder4.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder4.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder4.TabIndex = 14
+		Me.txtMRUFolder4.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder5.AcceptsReturn = True
+		Me.txtMRUFolder5.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder5.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder5.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder5.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder5.Location = New System.Drawing.Point(1, 92)
+		Me.txtMRUFolder5.MaxLength = 0
+		Me.txtMRUFolder5.Name = "txtMRUFolder5"
+		Me.txtMRUFolder5.ReadOnly = True
+		Me.txtMRUFolder5.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder5.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder5.TabIndex = 13
+		Me.txtMRUFolder5.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder3.AcceptsReturn = True
+		Me.txtMRUFolder3.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder3.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder3.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder3.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder3.Location = New System.Drawing.Point(1, 48)
+		Me.txtMRUFolder3.MaxLength = 0
+		Me.txtMRUFolder3.Name = "txtMRUFolder3"
+		Me.txtMRUFolder3.ReadOnly = True
+		Me.txtMRUFolder3.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder3.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder3.TabIndex = 12
+		Me.txtMRUFolder3.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtMRUFolder1.AcceptsReturn = True
+		Me.txtMRUFolder1.BackColor = System.Drawing.SystemColors.Control
+		Me.txtMRUFolder1.Cursor = System.Windows.Forms.Cursors.Arrow
+		Me.txtMRUFolder1.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtMRUFolder1.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtMRUFolder1.Location = New System.Drawing.Point(1, 4)
+		Me.txtMRUFolder1.MaxLength = 0
+		Me.txtMRUFolder1.Name = "txtMRUFolder1"
+		Me.txtMRUFolder1.ReadOnly = True
+		Me.txtMRUFolder1.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtMRUFolder1.Size = New System.Drawing.Size(412, 20)
+		Me.txtMRUFolder1.TabIndex = 11
+		Me.txtMRUFolder1.Text = "C:\Documents and Settings\Administrator\My Documents\My Transfers\Microsoft Groove " & _
+		"2007\Groove.en-us\Groove.en-us"
+		Me.txtSubject.AcceptsReturn = True
+		Me.txtSubject.BackColor = System.Drawing.SystemColors.Window
+		Me.txtSubject.Cursor = System.Windows.Forms.Cursors.IBeam
+		Me.txtSubject.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtSubject.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtSubject.Location = New System.Drawing.Point(74, 32)
+		Me.txtSubject.MaxLength = 0
+		Me.txtSubject.Name = "txtSubject"
+		Me.txtSubject.ReadOnly = True
+		Me.txtSubject.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtSubject.Size = New System.Drawing.Size(696, 20)
+		Me.txtSubject.TabIndex = 4
+		Me.txtEmailTo.AcceptsReturn = True
+		Me.txtEmailTo.BackColor = System.Drawing.SystemColors.Window
+		Me.txtEmailTo.Cursor = System.Windows.Forms.Cursors.IBeam
+		Me.txtEmailTo.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.txtEmailTo.ForeColor = System.Drawing.SystemColors.WindowText
+		Me.txtEmailTo.Location = New System.Drawing.Point(44, 10)
+		Me.txtEmailTo.MaxLength = 0
+		Me.txtEmailTo.Name = "txtEmailTo"
+		Me.txtEmailTo.ReadOnly = True
+		Me.txtEmailTo.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.txtEmailTo.Size = New System.Drawing.Size(726, 20)
+		Me.txtEmailTo.TabIndex = 2
+		Me.TreeView1.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.TreeView1.HideSelection = False
+		Me.TreeView1.Location = New System.Drawing.Point(12, 62)
+		Me.TreeView1.Name = "TreeView1"
+		Me.TreeView1.Size = New System.Drawing.Size(328, 478)
+		Me.TreeView1.TabIndex = 0
+        Me.ImageList1.ColorDepth = System.Windows.Forms.ColorDepth.Depth8Bit
+        Me.ImageList1.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ImageList1.TransparentColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer), CType(CType(192, Byte), Integer))
+        Me.lblTo.BackColor = System.Drawing.SystemColors.Control
+		Me.lblTo.Cursor = System.Windows.Forms.Cursors.Default
+		Me.lblTo.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.lblTo.ForeColor = System.Drawing.SystemColors.ControlText
+		Me.lblTo.Location = New System.Drawing.Point(14, 12)
+		Me.lblTo.Name = "lblTo"
+		Me.lblTo.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.lblTo.Size = New System.Drawing.Size(28, 14)
+		Me.lblTo.TabIndex = 1
+		Me.lblTo.Text = "To:"
+		Me.lblSubject.BackColor = System.Drawing.SystemColors.Control
+		Me.lblSubject.Cursor = System.Windows.Forms.Cursors.Default
+		Me.lblSubject.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.lblSubject.ForeColor = System.Drawing.SystemColors.ControlText
+		Me.lblSubject.Location = New System.Drawing.Point(16, 35)
+		Me.lblSubject.Name = "lblSubject"
+		Me.lblSubject.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.lblSubject.Size = New System.Drawing.Size(56, 14)
+		Me.lblSubject.TabIndex = 3
+		Me.lblSubject.Text = "Subject:"
+        Me.AcceptButton = Me.cmdOk
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 14.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.SystemColors.Control
+        Me.CancelButton = Me.cmdDeleteTheEmail
+        Me.ClientSize = New System.Drawing.Size(788, 550)
+        Me.ControlBox = False
+        Me.Controls.Add(Me.cmdOk)
+        Me.Controls.Add(Me.cmdCancel)
+        Me.Controls.Add(Me.cmdNewFolder)
+        Me.Controls.Add(Me.cmdDeleteTheEmail)
+        Me.Controls.Add(Me.Frame1)
+        Me.Controls.Add(Me.txtSubject)
+        Me.Controls.Add(Me.txtEmailTo)
+        Me.Controls.Add(Me.TreeView1)
+        Me.Controls.Add(Me.lblTo)
+        Me.Controls.Add(Me.lblSubject)
+        Me.Cursor = System.Windows.Forms.Cursors.Default
+        Me.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Location = New System.Drawing.Point(4, 23)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "frmChooseOutlookFolders2"
+        Me.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.Text = "Sent Items Organizer: Choose Where To File The Email"
+        Me.Frame1.ResumeLayout(False)
+        Me.Picture1.ResumeLayout(False)
+        Me.Picture1.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+End Sub
+#End Region 
+End Class
+End Namespace
