@@ -520,14 +520,14 @@ ErrorHandler:
                             returnedXML = returnedXML & DescendThruFolders(olChildFolders)
                         End If
 
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(olChildFolders)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(olChildFolders) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(olChildFolders)
                         olChildFolders = Nothing
 
-                        System.Runtime.InteropServices.Marshal.ReleaseComObject(olChildFolder2)
+                        If System.Runtime.InteropServices.Marshal.IsComObject(olChildFolder2) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(olChildFolder2)
                         olChildFolder2 = Nothing
                     End If
                 End If
-                System.Runtime.InteropServices.Marshal.ReleaseComObject(olFolder)
+                If System.Runtime.InteropServices.Marshal.IsComObject(olFolder) Then System.Runtime.InteropServices.Marshal.ReleaseComObject(olFolder)
 
                 olFolder = Nothing
 

@@ -6,7 +6,7 @@ Friend Class frmMain
     Inherits System.Windows.Forms.Form
 	
 	Public Sub CloseMe()
-		Call SaveSetting(SperryShared.CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer", "UpdateIndexVisible", 0)
+		Call SaveSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer", "UpdateIndexVisible", 0)
 		Me.Visible = False
 		' Reuses the Cancel handler, so stopping and closing follow one path.
 		cmdCancel_Click(cmdCancel, New System.EventArgs())
@@ -19,7 +19,7 @@ Friend Class frmMain
 	
 	Private Sub cmdHide_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdHide.Click
 		On Error GoTo cmdHide_Error
-		Call SaveSetting(SperryShared.CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer", "UpdateIndexVisible", 0)
+		Call SaveSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer", "UpdateIndexVisible", 0)
 		Me.Visible = False
 		Exit Sub
 cmdHide_Error: 
@@ -29,7 +29,7 @@ cmdHide_Error:
 	
 	Private Sub frmMain_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		Dim myStr As String
-		myStr = GetSetting(SperryShared.CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer", "ProcessPriority", "Idle")
+		myStr = GetSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer", "ProcessPriority", "Idle")
 		Dim tempPriority As ProcessPriority.ProcessPriorities
 		If myStr = "Idle" Then
 			tempPriority = ProcessPriority.ProcessPriorities.ppIdle

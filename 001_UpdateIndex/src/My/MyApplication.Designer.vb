@@ -5,5 +5,8 @@ Option Explicit On
 Namespace My
     
     Partial Friend Class MyApplication
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = Global.UpdateIndex.frmMain
+        End Sub
     End Class
 End Namespace

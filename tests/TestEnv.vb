@@ -1,0 +1,136 @@
+' A fresh world for each test: its own settings, app data folder and mailbox in a temporary
+' folder, never the user's.
+Imports System.Reflection
+Imports ElnetoShared
+
+Public Class TestEnv
+    Implements IDisposable
+
+    Public ReadOnly Folder As String
+    Public ReadOnly MailboxRoot As String
+
+    Shared Sub New()
+        ' Mono keeps CurrentUser settings under $HOME; point its store at a temporary folder.
+        Dim registry As String = IO.Path.Combine(IO.Path.GetTempPath(), "so-tests-registry-" & Process.GetCurrentProcess().Id)
+        Dim handler As Type = GetType(Microsoft.Win32.Registry).Assembly.GetType("Microsoft.Win32.KeyHandler")
+        handler.GetField("user_store", BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, registry)
+        handler.GetField("machine_store", BindingFlags.Static Or BindingFlags.NonPublic).SetValue(Nothing, registry)
+        Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", registry)
+    End Sub
+
+    Public Sub New()
+        Folder = IO.Path.Combine(IO.Path.GetTempPath(), "so-test-" & Guid.NewGuid().ToString("N"))
+        MailboxRoot = IO.Path.Combine(Folder, "mailbox")
+        IO.Directory.CreateDirectory(MailboxRoot)
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", IO.Path.Combine(Folder, "config"))
+        Environment.SetEnvironmentVariable("OUTLOOK_MAILBOX", MailboxRoot)
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\VB and VBA Program Settings", False)
+    End Sub
+
+    Public ReadOnly Property AppData As String
+        Get
+            Return CYSUtil.YSUtil_GetAppDataFolder()
+        End Get
+    End Property
+
+    ''' <summary>Makes a store with the given folders (paths below the store, "\" between levels).</summary>
+    Public Function AddStore(ByVal name As String, ByVal owner As String, ByVal isDefault As Boolean, ParamArray folders As String()) As String
+        Dim dir As String = IO.Path.Combine(MailboxRoot, name)
+        IO.Directory.CreateDirectory(dir)
+        IO.File.WriteAllText(IO.Path.Combine(dir, "store.txt"), "Owner: " & owner & vbLf & If(isDefault, "Default: yes" & vbLf, ""))
+        For Each f As String In folders
+            IO.Directory.CreateDirectory(IO.Path.Combine(dir, f.Replace("\"c, IO.Path.DirectorySeparatorChar)))
+        Next
+        Return dir
+    End Function
+
+    Public Sub SetSetting(ByVal key As String, ByVal value As String)
+        SaveSetting(CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer", key, value)
+    End Sub
+
+    Public Function Setting(ByVal key As String) As String
+        Return GetSetting(CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer", key, "")
+    End Function
+
+    ''' <summary>Puts the index template where the add-in's first run puts it.</summary>
+    Public Sub CopyIndexTemplate()
+        IO.File.Copy(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(TestEnv).Assembly.Location), "FolderList.xml"), AppData & "FolderList.xml", True)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            IO.Directory.Delete(Folder, True)
+        Catch
+        End Try
+    End Sub
+End Class
+
+''' <summary>
+''' Watches the forms that open while a test runs the program's own message loop: message boxes
+''' are answered with OK and their text kept, and other new forms go to OnForm.
+''' </summary>
+Public Class DialogWatcher
+    Implements IDisposable
+
+    Private WithEvents m_timer As New Timer With {.Interval = 50, .Enabled = True}
+    Private ReadOnly m_seen As New HashSet(Of Form)
+    Public ReadOnly MessageCount As New List(Of String)
+    Public OnForm As Action(Of Form)
+
+    Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_timer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If m_seen.Contains(f) Then Continue For
+            If f.GetType().Name = "MessageBoxForm" Then
+                m_seen.Add(f)
+                MessageCount.Add(f.Text)
+                f.DialogResult = DialogResult.OK
+                f.Close()
+            ElseIf OnForm IsNot Nothing Then
+                m_seen.Add(f)
+                OnForm(f)
+            End If
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_timer.Dispose()
+    End Sub
+End Class
+
+''' <summary>
+''' Mono's forms live on the one thread that first used them: every test that shows a form runs
+''' its body there, one at a time.
+''' </summary>
+Public Module Ui
+    Private ReadOnly m_work As New Concurrent.BlockingCollection(Of Action)
+    Private ReadOnly m_thread As Threading.Thread = StartThread()
+
+    Private Function StartThread() As Threading.Thread
+        Dim t As New Threading.Thread(Sub()
+                                          For Each work As Action In m_work.GetConsumingEnumerable()
+                                              work()
+                                          Next
+                                      End Sub)
+        t.IsBackground = True
+        t.SetApartmentState(Threading.ApartmentState.STA)
+        t.Start()
+        Return t
+    End Function
+
+    Public Sub RunOnUi(ByVal body As Action)
+        Dim failure As Exception = Nothing
+        Using done As New Threading.ManualResetEventSlim()
+            m_work.Add(Sub()
+                           Try
+                               body()
+                           Catch ex As Exception
+                               failure = ex
+                           Finally
+                               done.Set()
+                           End Try
+                       End Sub)
+            done.Wait()
+        End Using
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
+End Module
