@@ -25,6 +25,7 @@ Public Class TestEnv
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", IO.Path.Combine(Folder, "config"))
         Environment.SetEnvironmentVariable("OUTLOOK_MAILBOX", MailboxRoot)
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\VB and VBA Program Settings", False)
+        SaveSetting("ElnetoSoftware", "ElnetoSoftware", "CurrentProfile", ElnetoInterfaceEngine.Host.ProfileName)
     End Sub
 
     Public ReadOnly Property AppData As String
@@ -44,6 +45,17 @@ Public Class TestEnv
         Return dir
     End Function
 
+    ''' <summary>Writes an item file (header lines, a blank line, the body) into a mailbox folder.</summary>
+    Public Function AddItem(ByVal folder As String, ByVal body As String, ParamArray headers As String()) As String
+        Dim file As String = IO.Path.Combine(MailboxRoot, folder.Replace("\"c, IO.Path.DirectorySeparatorChar), Guid.NewGuid().ToString("N") & ".txt")
+        IO.File.WriteAllText(file, String.Join(vbLf, headers) & vbLf & vbLf & body)
+        Return file
+    End Function
+
+    Public Function ItemsIn(ByVal folder As String) As String()
+        Return IO.Directory.GetFiles(IO.Path.Combine(MailboxRoot, folder.Replace("\"c, IO.Path.DirectorySeparatorChar)))
+    End Function
+
     Public Sub SetSetting(ByVal key As String, ByVal value As String)
         SaveSetting(CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer", key, value)
     End Sub
@@ -54,7 +66,7 @@ Public Class TestEnv
 
     ''' <summary>Puts the index template where the add-in's first run puts it.</summary>
     Public Sub CopyIndexTemplate()
-        IO.File.Copy(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(TestEnv).Assembly.Location), "FolderList.xml"), AppData & "FolderList.xml", True)
+        IO.File.Copy(IO.Path.Combine(My.Application.Info.DirectoryPath, "FolderList.xml"), AppData & "FolderList.xml", True)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

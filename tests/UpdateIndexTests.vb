@@ -11,7 +11,7 @@ Public Class UpdateIndexTests
     End Function
 
     ''' <summary>Runs the main form as the program does, calling during once the rebuild has started.</summary>
-    Private Shared Function RunMainForm(ByVal watcher As DialogWatcher, Optional ByVal during As Action(Of frmMain) = Nothing) As List(Of String)
+    Friend Shared Function RunMainForm(ByVal watcher As DialogWatcher, Optional ByVal during As Action(Of frmMain) = Nothing) As List(Of String)
         Dim seen As New List(Of String)
         Dim form As New frmMain
         AddHandler form.lblStoreCount.TextChanged, Sub() seen.Add(form.lblStoreCount.Text)

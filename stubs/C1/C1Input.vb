@@ -1,4 +1,5 @@
-' Stand-in for the ComponentOne input controls: a C1Button is a WinForms Button.
+' Stand-in for the ComponentOne input controls: a C1Button is a WinForms Button, a C1TextBox a
+' WinForms TextBox.
 Namespace C1.Win.C1Input
     Public Enum VisualStyle
         Custom = 0
@@ -16,5 +17,22 @@ Namespace C1.Win.C1Input
 
         Public Property VisualStyle As VisualStyle
         Public Property VisualStyleBaseStyle As VisualStyle
+    End Class
+
+    Public Class C1TextBox
+        Inherits System.Windows.Forms.TextBox
+        Implements System.ComponentModel.ISupportInitialize
+
+        Public Property VisualStyle As VisualStyle
+        ' The real control keeps Text apart from a typed Value when this is True; the stand-in has
+        ' no Value, so Text is always just the text.
+        Public Property TextDetached As Boolean
+
+        ' Nothing is deferred while the designer sets the properties.
+        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        End Sub
     End Class
 End Namespace

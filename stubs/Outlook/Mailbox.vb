@@ -94,6 +94,36 @@ Namespace Microsoft.Office.Interop.Outlook
             Return IO.Directory.GetFiles(dir).Where(Function(f) Not (IO.Path.GetFileName(f) = StoreFile AndAlso StoreDirOf(f) = dir)).OrderBy(Function(f) IO.Path.GetFileName(f), StringComparer.Ordinal).ToList()
         End Function
 
+        ''' <summary>A new, unused item file name in a folder.</summary>
+        Public Shared Function NewItemFile(ByVal dir As String) As String
+            Return IO.Path.Combine(dir, Now.ToString("yyyyMMdd-HHmmss-fff-") & Guid.NewGuid().ToString("N").Substring(0, 8) & ".txt")
+        End Function
+
+        ''' <summary>The name part of "Name &lt;address&gt;" (the address when there is no name).</summary>
+        Public Shared Function NameOfEntry(ByVal entry As String) As String
+            Dim open As Integer = entry.IndexOf("<"c)
+            Return If(open > 0, entry.Substring(0, open).Trim().Trim(""""c), If(open = 0, AddressOfEntry(entry), entry.Trim()))
+        End Function
+
+        ''' <summary>The address part of "Name &lt;address&gt;" (the whole entry when it has no brackets).</summary>
+        Public Shared Function AddressOfEntry(ByVal entry As String) As String
+            Dim open As Integer = entry.IndexOf("<"c)
+            Dim close As Integer = entry.IndexOf(">"c, Math.Max(open, 0))
+            Return If(open >= 0 AndAlso close > open, entry.Substring(open + 1, close - open - 1).Trim(), entry.Trim())
+        End Function
+
+        ''' <summary>The entries of a recipient list joined with ";".</summary>
+        Public Shared Function SplitRecipients(ByVal list As String) As List(Of String)
+            Return If(list, "").Split(";"c).Select(Function(r) r.Trim()).Where(Function(r) r <> "").ToList()
+        End Function
+
+        ''' <summary>The address book: "Name &lt;address&gt;" lines of addressbook.txt.</summary>
+        Public Shared Function AddressBook() As List(Of String)
+            Dim file As String = IO.Path.Combine(Root, AddressBookFile)
+            If Not IO.File.Exists(file) Then Return New List(Of String)
+            Return IO.File.ReadAllLines(file).Select(Function(l) l.Trim()).Where(Function(l) l <> "").ToList()
+        End Function
+
         ''' <summary>The folder of a store's default folder kind, or "" when the store has none.</summary>
         Public Shared Function DefaultFolderDir(ByVal storeDir As String, ByVal folderType As Integer) As String
             Dim name As String

@@ -1153,7 +1153,7 @@ L0:
         End If
         ' Example: with version 11, the Inbox icon is read from <app
         ' folder>\images\Toolbars\OL2003-Inbox.bmp.
-        directoryPath = My.Application.Info.DirectoryPath & "\images\Toolbars\" & olName
+        directoryPath = IO.Path.Combine(My.Application.Info.DirectoryPath, "images", "Toolbars", olName)
         '
         ' Load up the image list with the tab and command button bitmaps
         '

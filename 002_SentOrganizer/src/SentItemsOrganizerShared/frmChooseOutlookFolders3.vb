@@ -1189,7 +1189,7 @@ L0:
         Else
             theOtherDir = "OL2003"
         End If
-        theDir = My.Application.Info.DirectoryPath & "\images\Toolbars\" & theOtherDir
+        theDir = IO.Path.Combine(My.Application.Info.DirectoryPath, "images", "Toolbars", theOtherDir)
 
         ' These keys are the image names that GetFolderImage and GetFolderNames use. "MailItems"
         ' and "Inbox" share one file.

@@ -1395,7 +1395,7 @@ ErrHandler:
 
         ' Bitmaps are read as "<prefix>-<Name>.bmp" from images\Toolbars under the application
         ' folder. A missing file raises into the caller's handler before m_imageListLoaded is set.
-        fullImagePath = My.Application.Info.DirectoryPath & "\images\Toolbars\" & myImageSize
+        fullImagePath = IO.Path.Combine(My.Application.Info.DirectoryPath, "images", "Toolbars", myImageSize)
 
         ImageList1.Images.Add("MailItems", System.Drawing.Image.FromFile(fullImagePath + "-Inbox.bmp"))
         ImageList1.Images.Add("PostItems", System.Drawing.Image.FromFile(fullImagePath + "-Subfolders.bmp"))
