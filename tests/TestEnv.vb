@@ -86,7 +86,7 @@ Public Class DialogWatcher
 
     Private WithEvents m_timer As New Timer With {.Interval = 50, .Enabled = True}
     Private ReadOnly m_seen As New HashSet(Of Form)
-    Public ReadOnly MessageCount As New List(Of String)
+    Public ReadOnly Messages As New List(Of String)
     Public OnForm As Action(Of Form)
 
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_timer.Tick
@@ -94,7 +94,7 @@ Public Class DialogWatcher
             If m_seen.Contains(f) Then Continue For
             If f.GetType().Name = "MessageBoxForm" Then
                 m_seen.Add(f)
-                MessageCount.Add(f.Text)
+                Messages.Add(f.Text)
                 f.DialogResult = DialogResult.OK
                 f.Close()
             ElseIf OnForm IsNot Nothing Then

@@ -53,7 +53,7 @@ Public Class UpdateIndexTests
             Assert.Equal("1", env.Setting("LoadRefreshWanted"))
             Assert.Equal("0", env.Setting("RebuildingIndexStatus"))
             ' The process priority goes to Windows calls that are not to be had here: reported, and the run goes on.
-            Assert.Contains("SentOrganizer.ProcessPrioritySet", watcher.MessageCount)
+            Assert.Contains("SentOrganizer.ProcessPrioritySet", watcher.Messages)
         End Using
         End Sub)
     End Sub

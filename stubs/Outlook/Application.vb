@@ -76,13 +76,13 @@ Namespace Microsoft.Office.Interop.Outlook
         End Function
 
         Public Function GetFolderFromID(ByVal entryIDFolder As String, Optional ByVal entryIDStore As Object = Nothing) As MAPIFolder
-            Dim dir As String = Mailbox.PathOf(entryIDFolder)
+            Dim dir As String = Mailbox.Find(entryIDFolder, entryIDStore)
             If dir = "" OrElse Not IO.Directory.Exists(dir) Then Throw New Global.System.Runtime.InteropServices.COMException("The folder was not found.")
             Return New MAPIFolder(dir)
         End Function
 
         Public Function GetItemFromID(ByVal entryIDItem As String, Optional ByVal entryIDStore As Object = Nothing) As Object
-            Dim file As String = Mailbox.PathOf(entryIDItem)
+            Dim file As String = Mailbox.Find(entryIDItem, entryIDStore)
             If file = "" OrElse Not IO.File.Exists(file) Then Throw New Global.System.Runtime.InteropServices.COMException("The item was not found.")
             Return MailItem.Load(file)
         End Function

@@ -65,6 +65,17 @@ Namespace Microsoft.Office.Interop.Outlook
             Return IO.Path.Combine(Root, Text.Encoding.UTF8.GetString(bytes))
         End Function
 
+        ''' <summary>
+        ''' The path an entry id stands for, if it exists: without a store id only in the default
+        ''' store, with one only in that store. "" when not found.
+        ''' </summary>
+        Public Shared Function Find(ByVal entryId As String, ByVal storeId As Object) As String
+            Dim path As String = PathOf(entryId)
+            If path = "" OrElse Not (IO.Directory.Exists(path) OrElse IO.File.Exists(path)) Then Return ""
+            Dim store As String = If(storeId Is Nothing OrElse TypeOf storeId Is Global.System.Reflection.Missing OrElse CStr(storeId) = "", DefaultStoreDir(), PathOf(CStr(storeId)))
+            Return If(StoreDirOf(path) = store, path, "")
+        End Function
+
         Public Shared Function StoreDirOf(ByVal fullPath As String) As String
             Dim relative As String = fullPath.Substring(Root.Length).Trim(IO.Path.DirectorySeparatorChar)
             Return IO.Path.Combine(Root, relative.Split(IO.Path.DirectorySeparatorChar)(0))

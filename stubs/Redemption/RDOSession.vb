@@ -40,7 +40,7 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
     End Function
 
     Public Function GetMessageFromID(ByVal entryId As String, Optional ByVal storeId As Object = Nothing, Optional ByVal flags As Object = Nothing) As RDOMail
-        Dim file As String = Outlook.Mailbox.PathOf(entryId)
+        Dim file As String = Outlook.Mailbox.Find(entryId, storeId)
         If file = "" OrElse Not IO.File.Exists(file) Then Throw New Runtime.InteropServices.COMException("The message was not found.")
         Return New RDOMail(file)
     End Function
@@ -109,7 +109,7 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
     End Function
 
     Public Function GetFolderFromID(ByVal entryId As String, Optional ByVal storeId As Object = Nothing, Optional ByVal flags As Object = Nothing) As RDOFolder
-        Dim dir As String = Outlook.Mailbox.PathOf(entryId)
+        Dim dir As String = Outlook.Mailbox.Find(entryId, storeId)
         If dir = "" OrElse Not IO.Directory.Exists(dir) Then Throw New Runtime.InteropServices.COMException("The folder was not found.")
         Return New RDOFolder2(dir)
     End Function

@@ -1205,7 +1205,7 @@ L0:
 		For i = 1 To folderCount
 			folderTxt = GetSetting(YSUtil_GetAppTitle(), "SentOrganizer", Key & "AssocFolderName" & i, "0")
 			strEntryId = GetSetting(YSUtil_GetAppTitle(), "SentOrganizer", Key & "AssocFolderEntryId" & i, "0")
-			strStoreId = GetSetting(YSUtil_GetAppTitle(), "SentOrganizer", "AssocFolderStoreId" & i, "0")
+			strStoreId = GetSetting(YSUtil_GetAppTitle(), "SentOrganizer", Key & "AssocFolderStoreId" & i, "0")
 			lineNum = 4
 			ContactMoveToFolder = MoveIt(olItem, strEntryId, strStoreId, "ContactMoveToFolder")
 		Next i
