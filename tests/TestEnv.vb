@@ -79,7 +79,7 @@ End Class
 
 ''' <summary>
 ''' Watches the forms that open while a test runs the program's own message loop: message boxes
-''' are answered with OK and their text kept, and other new forms go to OnForm.
+''' are answered with OK and their titles kept, and each form that shows goes to OnForm.
 ''' </summary>
 Public Class DialogWatcher
     Implements IDisposable
@@ -90,16 +90,19 @@ Public Class DialogWatcher
     Public OnForm As Action(Of Form)
 
     Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_timer.Tick
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If m_seen.Contains(f) Then Continue For
+        Dim open As List(Of Form) = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible).ToList()
+        m_seen.RemoveWhere(Function(f) Not open.Contains(f))
+        For Each f As Form In open
+            If Not m_seen.Add(f) Then Continue For
+            AddHandler f.VisibleChanged, Sub() If Not f.Visible Then m_seen.Remove(f)
             If f.GetType().Name = "MessageBoxForm" Then
-                m_seen.Add(f)
                 Messages.Add(f.Text)
                 f.DialogResult = DialogResult.OK
                 f.Close()
             ElseIf OnForm IsNot Nothing Then
-                m_seen.Add(f)
-                OnForm(f)
+                ' Outside the tick, so that the timer goes on while a dialog opened here is shown.
+                Dim handler As Action(Of Form) = OnForm
+                f.BeginInvoke(New Action(Sub() handler(f)))
             End If
         Next
     End Sub

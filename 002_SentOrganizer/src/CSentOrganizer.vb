@@ -488,7 +488,7 @@ ProcError:
                             ' negative and the error handler shows a message box.
                             myBillingInfoCode = Mid(Item.BillingInformation, colonLocation1, colonLocation2 - colonLocation1)
                             codeDescription = Mid(Item.BillingInformation, colonLocation2 + 1, Len(Item.BillingInformation) - colonLocation2)
-                            codeAbbreviation = Mid(Item.BillingInformation, 1, colonLocation1 - 1)
+                            codeAbbreviation = Mid(Item.BillingInformation, 1, colonLocation1 - 2)
                             Item.BillingInformation = codeAbbreviation
                             Dim myProcessOneSentItem As CProcessOneSentItem
 

@@ -476,7 +476,7 @@ CatchErr:
 
     End Sub
 
-    Private Sub grdKeywords_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs)
+    Private Sub grdKeywords_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles grdKeywords.MouseMove
         HandleMouseMove(grdKeywords.Name)
     End Sub
     Private Sub Label10_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles Label10.MouseMove
@@ -491,7 +491,7 @@ CatchErr:
     Private Sub optAlwaysSave_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles optAlwaysSave.MouseMove
         HandleMouseMove(optAlwaysSave.Name)
     End Sub
-    Private Sub grdContacts_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs)
+    Private Sub grdContacts_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles grdContacts.MouseMove
         HandleMouseMove(grdContacts.Name)
     End Sub
     Private Sub cmdChooseFolder_MouseMove(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.MouseEventArgs) Handles cmdChooseFolder.MouseMove

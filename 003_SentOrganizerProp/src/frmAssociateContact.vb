@@ -264,10 +264,10 @@ HandleError:
                 WriteToLog("cmdOK", "Name: " & aName(i))
                 WriteToLog("cmdOK", "Tag: " & aName(i))
 
-                SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefContactName) & CStr(i), CStr(aName(i)))
+                SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefContactName) & CStr(i), Trim(CStr(aName(i))))
                 ' Typed entries have no separate address, so the same text goes into both name and
                 ' tag.
-                SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefContactTag) & CStr(i), CStr(aName(i)))
+                SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefContactTag) & CStr(i), Trim(CStr(aName(i))))
 
             Next i
 
@@ -367,7 +367,7 @@ HandleError:
                 upperBound = upperBound + UBound(aName)
 
                 For j = 1 To UBound(aName)
-                    existingName = CStr(aName(j))
+                    existingName = Trim(CStr(aName(j)))
 
                     ' Earlier names are stored after the picked ones. With 2 picked and 3
                     ' existing, rows 1-2 hold picks, rows 3-5 hold the existing names, and the

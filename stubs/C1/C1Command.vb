@@ -2,6 +2,7 @@
 ' C1DockingTabPage pages can leave and rejoin the tab strip, and a C1ContextMenu is a
 ' ContextMenuStrip built from C1Command objects, attached to controls by a C1CommandHolder.
 Imports System.ComponentModel
+Imports System.Drawing
 Imports System.Windows.Forms
 
 Namespace C1.Win.C1Command
@@ -53,17 +54,19 @@ Namespace C1.Win.C1Command
             End If
         End Sub
 
-        ' Takes the page off the tab strip, or puts it back among the shown pages in its place.
+        ' Takes the page off the tab strip, or puts it back among the shown pages in its place. The
+        ' selected page stays selected unless it is the one taken off.
         Friend Sub ShowPage(ByVal page As C1DockingTabPage, ByVal shown As Boolean)
+            If shown = TabPages.Contains(page) Then Return
+            Dim selected As TabPage = SelectedTab
             If shown Then
-                If TabPages.Contains(page) Then Return
                 Dim index As Integer = 0
                 For Each other As C1DockingTabPage In m_pages
                     If other Is page Then Exit For
                     If TabPages.Contains(other) Then index += 1
                 Next
                 TabPages.Insert(index, page)
-            ElseIf TabPages.Contains(page) Then
+            Else
                 m_hiding = True
                 Try
                     TabPages.Remove(page)
@@ -71,6 +74,13 @@ Namespace C1.Win.C1Command
                     m_hiding = False
                 End Try
             End If
+            If selected IsNot Nothing AndAlso TabPages.Contains(selected) Then SelectedTab = selected
+            ' Mono leaves the page it selects in place of a removed one hidden (and its TabPage.Visible
+            ' setter does nothing, hence Control's).
+            Dim current As TabPage = SelectedTab
+            For Each shownPage As TabPage In TabPages
+                DirectCast(shownPage, Control).Visible = shownPage Is current
+            Next
         End Sub
 
         ' Nothing is deferred while the designer sets the properties.
@@ -181,16 +191,18 @@ Namespace C1.Win.C1Command
 
     ''' <summary>
     ''' A context menu of the linked commands. Attached to a control it becomes the control's
-    ''' ContextMenuStrip, so a right-click opens it; before it opens every command is asked whether
-    ''' it is enabled, and a chosen command's Click gets the control the menu opened on. While the
-    ''' control has the focus, a command's Shortcut invokes it the same way.
+    ''' ContextMenuStrip, so a right-click opens it (ShowContextMenu opens it from code); before it
+    ''' opens every command is asked whether it is enabled, and a chosen command's Click gets the
+    ''' control the menu opened on. While the control has the focus, a command's Shortcut invokes
+    ''' it the same way.
     ''' </summary>
     Public Class C1ContextMenu
         Inherits C1Command
 
         Private ReadOnly m_links As New C1CommandLinks
         Private ReadOnly m_strip As New ContextMenuStrip
-        Private m_lastRightClicked As Control
+        ' The control that ShowContextMenu is opening the menu on.
+        Private m_showingOn As Control
 
         Public Sub New()
             m_strip.Tag = Me
@@ -207,19 +219,22 @@ Namespace C1.Win.C1Command
             Dim previous As C1ContextMenu = If(control.ContextMenuStrip Is Nothing, Nothing, TryCast(control.ContextMenuStrip.Tag, C1ContextMenu))
             If previous IsNot Nothing Then previous.Detach(control)
             control.ContextMenuStrip = m_strip
-            AddHandler control.MouseDown, AddressOf ControlMouseDown
             AddHandler control.KeyDown, AddressOf ControlKeyDown
         End Sub
 
         Friend Sub Detach(ByVal control As Control)
-            RemoveHandler control.MouseDown, AddressOf ControlMouseDown
             RemoveHandler control.KeyDown, AddressOf ControlKeyDown
             If control.ContextMenuStrip Is m_strip Then control.ContextMenuStrip = Nothing
-            If m_lastRightClicked Is control Then m_lastRightClicked = Nothing
         End Sub
 
-        Private Sub ControlMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
-            If e.Button = MouseButtons.Right Then m_lastRightClicked = CType(sender, Control)
+        ' Opens the menu at a point of the control (client coordinates), as a right-click there does.
+        Public Sub ShowContextMenu(ByVal control As Control, ByVal pos As Point)
+            m_showingOn = control
+            Try
+                m_strip.Show(control, pos)
+            Finally
+                m_showingOn = Nothing
+            End Try
         End Sub
 
         Private Sub ControlKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
@@ -236,8 +251,8 @@ Namespace C1.Win.C1Command
 
         ' Rebuilds the items from the links each time, so they show the commands as they are now.
         Private Sub StripOpening(ByVal sender As Object, ByVal e As CancelEventArgs)
-            Dim source As Control = m_strip.SourceControl
-            If source Is Nothing OrElse source.ContextMenuStrip IsNot m_strip Then source = m_lastRightClicked
+            ' A right-click sets SourceControl (Mono's Show from code does not, hence ShowContextMenu).
+            Dim source As Control = If(m_showingOn, m_strip.SourceControl)
             Dim oldItems As New List(Of ToolStripItem)
             For Each item As ToolStripItem In m_strip.Items
                 oldItems.Add(item)

@@ -126,6 +126,7 @@ Namespace C1.Win.C1FlexGrid.Classic
         Private m_extendLastCol As Boolean
         Private m_focusRect As FocusRectEnum = FocusRectEnum.Light
         Private m_gridColorFixed As Color = SystemColors.ControlDark
+        Private m_inLayout As Boolean
 
         Public Sub New()
             MyBase.AllowUserToAddRows = False
@@ -135,6 +136,7 @@ Namespace C1.Win.C1FlexGrid.Classic
             MyBase.RowHeadersVisible = False
             MyBase.MultiSelect = True
             MyBase.SelectionMode = DataGridViewSelectionMode.CellSelect
+            AddHandler VerticalScrollBar.VisibleChanged, AddressOf VerticalScrollBarVisibleChanged
             ' The Classic grid starts with 50 rows and 10 columns.
             Cols = 10
             Rows = 50
@@ -307,11 +309,50 @@ Namespace C1.Win.C1FlexGrid.Classic
             ApplyLayout()
         End Sub
 
-        Friend Sub ApplyLayout()
-            Dim last As DataGridViewColumn = If(m_extendLastCol, Columns.GetLastColumn(DataGridViewElementStates.Visible, DataGridViewElementStates.None), Nothing)
+        ' The first or last visible column, or Nothing (Mono's Columns.GetFirstColumn and
+        ' GetLastColumn always return Nothing).
+        Private Function VisibleColumn(ByVal first As Boolean) As DataGridViewColumn
+            Dim found As DataGridViewColumn = Nothing
             For Each column As DataGridViewColumn In Columns
-                column.AutoSizeMode = If(column Is last, DataGridViewAutoSizeColumnMode.Fill, DataGridViewAutoSizeColumnMode.NotSet)
+                If column.Visible Then
+                    found = column
+                    If first Then Exit For
+                End If
             Next
+            Return found
+        End Function
+
+        ' With ExtendLastCol the last visible column gets the width that the other columns leave.
+        ' (Computed here rather than with AutoSizeMode.Fill, which Mono's DataGridView ignores.)
+        Friend Sub ApplyLayout()
+            If m_inLayout OrElse Not m_extendLastCol Then Return
+            Dim last As DataGridViewColumn = VisibleColumn(False)
+            If last Is Nothing Then Return
+            Dim available As Integer = ClientSize.Width
+            If VerticalScrollBar.Visible Then available -= VerticalScrollBar.Width
+            For Each column As DataGridViewColumn In Columns
+                If column.Visible AndAlso column IsNot last Then available -= column.Width
+            Next
+            m_inLayout = True
+            Try
+                last.Width = Math.Max(last.MinimumWidth, available)
+            Finally
+                m_inLayout = False
+            End Try
+        End Sub
+
+        Protected Overrides Sub OnClientSizeChanged(ByVal e As EventArgs)
+            MyBase.OnClientSizeChanged(e)
+            ApplyLayout()
+        End Sub
+
+        Protected Overrides Sub OnColumnWidthChanged(ByVal e As DataGridViewColumnEventArgs)
+            MyBase.OnColumnWidthChanged(e)
+            ApplyLayout()
+        End Sub
+
+        Private Sub VerticalScrollBarVisibleChanged(ByVal sender As Object, ByVal e As EventArgs)
+            ApplyLayout()
         End Sub
 #End Region
 
@@ -400,9 +441,10 @@ Namespace C1.Win.C1FlexGrid.Classic
             End Set
         End Property
 
+        ' The cursor column (a hidden one too: the DataGridView's current cell is then in the first
+        ' visible column).
         Public Property Col As Integer
             Get
-                If CurrentCell IsNot Nothing Then Return CurrentCell.ColumnIndex
                 Return m_cursorCol
             End Get
             Set(ByVal value As Integer)
@@ -414,22 +456,23 @@ Namespace C1.Win.C1FlexGrid.Classic
         Public Overloads Sub [Select](ByVal row As Integer, ByVal col As Integer)
             If row < -1 OrElse row >= Rows Then Throw New ArgumentOutOfRangeException(NameOf(row))
             If col < 0 OrElse col >= Columns.Count Then Throw New ArgumentOutOfRangeException(NameOf(col))
-            m_cursorCol = col
             If row < m_fixedRows Then
                 CurrentCell = Nothing
                 ClearSelection()
                 m_fixedCursorRow = row
+                m_cursorCol = col
                 Return
             End If
             Dim gridRow As DataGridViewRow = MyBase.Rows(row - m_fixedRows)
             Dim shownCol As Integer = col
             If Not Columns(shownCol).Visible Then
-                Dim first As DataGridViewColumn = Columns.GetFirstColumn(DataGridViewElementStates.Visible)
+                Dim first As DataGridViewColumn = VisibleColumn(True)
                 If first Is Nothing Then Throw New InvalidOperationException("The grid has no visible column.")
                 shownCol = first.Index
             End If
             CurrentCell = gridRow.Cells(shownCol)
             m_fixedCursorRow = -1
+            m_cursorCol = col
             ClearSelection()
             If MyBase.SelectionMode = DataGridViewSelectionMode.FullRowSelect Then
                 gridRow.Selected = True
@@ -468,9 +511,19 @@ Namespace C1.Win.C1FlexGrid.Classic
         End Property
 
         Protected Overrides Sub OnCurrentCellChanged(ByVal e As EventArgs)
-            If CurrentCell IsNot Nothing Then m_fixedCursorRow = -1
+            If CurrentCell IsNot Nothing Then
+                m_fixedCursorRow = -1
+                m_cursorCol = CurrentCell.ColumnIndex
+            End If
             MyBase.OnCurrentCellChanged(e)
         End Sub
+
+        ' Mono's DataGridView acts on a key even when a KeyDown handler (a command's shortcut) has
+        ' handled it.
+        Protected Overrides Function ProcessDataGridViewKey(ByVal e As KeyEventArgs) As Boolean
+            If e.Handled Then Return True
+            Return MyBase.ProcessDataGridViewKey(e)
+        End Function
 
         ' A right-click on a row outside the selection selects it first, so that a context menu
         ' acts on the row under the mouse.

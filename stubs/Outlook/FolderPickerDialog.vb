@@ -33,10 +33,14 @@ Namespace Microsoft.Office.Interop.Outlook
 
         ''' <summary>The chosen folder's directory, or "" on Cancel.</summary>
         Public Shared Function Pick() As String
+            Dim chosen As String = ""
             Using dialog As New FolderPickerDialog
-                If dialog.ShowDialog() <> DialogResult.OK OrElse dialog.Tree.SelectedNode Is Nothing Then Return ""
-                Return CStr(dialog.Tree.SelectedNode.Tag)
+                AddHandler dialog.FormClosing, Sub()
+                                                   If dialog.DialogResult = DialogResult.OK AndAlso dialog.Tree.SelectedNode IsNot Nothing Then chosen = CStr(dialog.Tree.SelectedNode.Tag)
+                                               End Sub
+                dialog.ShowDialog()
             End Using
+            Return chosen
         End Function
     End Class
 End Namespace

@@ -89,6 +89,7 @@ Namespace Microsoft.Office.Interop.Outlook
 
         ''' <summary>The folder for a path \\Store\Folder\Sub, or "" when there is none.</summary>
         Public Shared Function DirOfFolderPath(ByVal folderPath As String) As String
+            If folderPath.Trim("\"c) = "" Then Return ""
             Dim parts As String() = folderPath.TrimStart("\"c).Split("\"c)
             Dim dir As String = IO.Path.Combine(Root, IO.Path.Combine(parts))
             Return If(IO.Directory.Exists(dir), dir, "")
