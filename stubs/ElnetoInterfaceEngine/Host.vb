@@ -20,7 +20,20 @@ Public Class Host
         Application.EnableVisualStyles()
         Dim host As New Host
         host.StartAddIn()
+        AddHandler Application.Idle, Sub() EnableWindowsAfterDialogs()
         Application.Run(host)
+    End Sub
+
+    ''' <summary>
+    ''' Mono leaves the other windows disabled when a modal dialog ends by hiding itself, as the
+    ''' add-in's folder picker does; once no dialog is up, the host enables them again.
+    ''' </summary>
+    Public Shared Sub EnableWindowsAfterDialogs()
+        Dim forms As List(Of Form) = Application.OpenForms.Cast(Of Form)().ToList()
+        If forms.Any(Function(f) f.Visible AndAlso f.Modal) Then Return
+        For Each f As Form In forms.Where(Function(w) Not w.Enabled)
+            f.Enabled = True
+        Next
     End Sub
 
     Public Sub New()
@@ -152,6 +165,7 @@ Public Class ComposeForm
         m_host.App.ActiveInspectorWindow = Inspector
         Dim cancel As Boolean = False
         button.Module_.YSButtonAction(button.ButtonId, cancel)
+        Host.EnableWindowsAfterDialogs()
         If Inspector.CurrentItem.Sent Then Close()
     End Sub
 End Class
