@@ -2,6 +2,12 @@
 Imports Xunit.Runners
 
 Public Module TestRunner
+    ' Mono's shutdown can abort its timer thread in the middle of a sort and turn a passing run into
+    ' exit code 1, so the runner leaves at once with its own code.
+    <Runtime.InteropServices.DllImport("libc", EntryPoint:="_exit")>
+    Private Sub ExitNow(ByVal code As Integer)
+    End Sub
+
     Public Function Main(ByVal args As String()) As Integer
         Dim passed, failed, skipped As Integer
         Using done As New Threading.ManualResetEvent(False), runner As AssemblyRunner = AssemblyRunner.WithoutAppDomain(GetType(TestRunner).Assembly.Location)
@@ -19,6 +25,8 @@ Public Module TestRunner
             Loop
         End Using
         Console.WriteLine($"{passed} passed, {failed} failed, {skipped} skipped")
-        Return If(failed = 0 AndAlso passed > 0, 0, 1)
+        Console.Out.Flush()
+        ExitNow(If(failed = 0 AndAlso passed > 0, 0, 1))
+        Return 1
     End Function
 End Module

@@ -136,5 +136,16 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return Mailbox.ItemFiles(m_dir).Select(Function(f) MailItem.Load(f)).GetEnumerator()
         End Function
+
+        ''' <summary>The first item whose header matches a "[Name] = 'value'" filter, or Nothing.</summary>
+        Public Function Find(ByVal filter As String) As Object
+            Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(filter, "^\s*\[(\w+)\]\s*=\s*'(.*)'\s*$")
+            If Not m.Success Then Throw New ArgumentException("Unsupported filter: " & filter)
+            For Each f As String In Mailbox.ItemFiles(m_dir)
+                Dim value As String = Nothing
+                If Mailbox.ReadHeaders(f).TryGetValue(m.Groups(1).Value, value) AndAlso value = m.Groups(2).Value Then Return MailItem.Load(f)
+            Next
+            Return Nothing
+        End Function
     End Class
 End Namespace

@@ -1235,7 +1235,7 @@ L0:
 		End If
 		
 		lineNum = 6
-		rdomailItem = GetRDOMailItem(myRDOSession, olItem.EntryId, olItem.parent.EntryId)
+		rdomailItem = GetRDOMailItem(myRDOSession, olItem.EntryId, olItem.parent.StoreID)
 		
 		If Not rdomailItem Is Nothing Then
 			WriteToLog("MoveIt", "Grabbed Item: '" & rdomailItem.Subject & "'")
