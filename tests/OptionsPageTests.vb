@@ -130,7 +130,7 @@ Public Class OptionsPageTests
     End Sub
 
     <Fact>
-    Public Sub J10_PageLoadsTheSavedValuesMarksChangesAndApplySavesThem()
+    Public Sub PageLoadsTheSavedValuesMarksChangesAndApplySavesThem()
         Run(Sub(env, host, watcher)
                 For Each pair In {"Order1=2", "Order2=3", "Order3=1", "Order4=0", "PromptOutlookFolder=False", "MoveToFolderName=" & Projects, "IgnoreCC=1", "SharedDefaults=0"}
                     env.SetSetting(pair.Split("="c)(0), pair.Split("="c)(1))
@@ -164,7 +164,7 @@ Public Class OptionsPageTests
     End Sub
 
     <Fact>
-    Public Sub J11_ChooseOutlookFolderShowsThePathAndApplySavesItsIds()
+    Public Sub ChooseOutlookFolderShowsThePathAndApplySavesItsIds()
         Run(Sub(env, host, watcher)
                 Dim dialog As OptionsDialog = Options(host, 1)
                 Dim box As TextBox = Ctl(Of TextBox)(dialog, "txtSaveToFolder")
@@ -187,7 +187,7 @@ Public Class OptionsPageTests
     End Sub
 
     <Fact>
-    Public Sub J12_KeywordRulesAreAddedEditedAndDeletedAndFileSentMail()
+    Public Sub KeywordRulesAreAddedEditedAndDeletedAndFileSentMail()
         Run(Sub(env, host, watcher)
                 Dim dialog As OptionsDialog = Options(host, 2)
                 Dim keywords As DataGridView = Grid(dialog, "grdKeywords")
@@ -227,7 +227,7 @@ Public Class OptionsPageTests
     End Sub
 
     <Fact>
-    Public Sub J13_ContactRulesFromTypedNamesOrTheAddressBookFileSentMail()
+    Public Sub ContactRulesFromTypedNamesOrTheAddressBookFileSentMail()
         Run(Sub(env, host, watcher)
                 Dim dialog As OptionsDialog = Options(host, 3)
                 Dim contacts As DataGridView = Grid(dialog, "grdContacts")
@@ -275,7 +275,7 @@ Public Class OptionsPageTests
     End Sub
 
     <Fact>
-    Public Sub J14_ManageOverridesSavesFivePairsAndAnEmptyAccountClearsItsSlot()
+    Public Sub ManageOverridesSavesFivePairsAndAnEmptyAccountClearsItsSlot()
         Run(Sub(env, host, watcher)
                 env.SetSetting("FromAccount2", "old@example.com")
                 env.SetSetting("FromOutlookFolderName2", Projects)
@@ -306,7 +306,7 @@ Public Class OptionsPageTests
     End Sub
 
     <Fact>
-    Public Sub J15_AdvancedSettingsLoadAndSave()
+    Public Sub AdvancedSettingsLoadAndSave()
         Run(Sub(env, host, watcher)
                 For Each pair In {"OverrideSendButton=0", "MoveWanted=1", "IndexPublicFoldersWanted=1", "ProcessPriority=High", "DelayLength=500"}
                     env.SetSetting(pair.Split("="c)(0), pair.Split("="c)(1))
@@ -329,7 +329,7 @@ Public Class OptionsPageTests
     End Sub
 
     <Fact>
-    Public Sub J16_RunNowRefusesWhileDirtyThenOrganizesAFolderAndCanBeCancelled()
+    Public Sub RunNowRefusesWhileDirtyThenOrganizesAFolderAndCanBeCancelled()
         Run(Sub(env, host, watcher)
                 env.SetSetting("Order1", "2")
                 SaveRule(env, "31", "Keyword", "invoice", Projects)
@@ -379,7 +379,7 @@ Public Class OptionsPageTests
     End Sub
 
     <Fact>
-    Public Sub J17_HotHelpIsSentOnceUntilResetAndEnabledSwitchesThePage()
+    Public Sub HotHelpIsSentOnceUntilResetAndEnabledSwitchesThePage()
         Run(Sub(env, host, watcher)
                 Dim dialog As OptionsDialog = Options(host)
                 Dim tabs As New Dictionary(Of String, Integer) From {{"Label8", 0}, {"Label9", 0}, {"Label10", 0}, {"Label11", 0}, {"cmdRunNow", 0}, {"OrganizeProgressBar", 0},
