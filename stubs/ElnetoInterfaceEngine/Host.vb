@@ -207,9 +207,9 @@ Public Class OptionsDialog
     Public Sub New(ByVal host As Host)
         m_host = host
         Text = "Options"
-        Size = New Size(720, 600)
         Page = CType(CreateObject("UC1_NET.UC1"), IModulePropAPI)
         Dim pageControl As Control = CType(Page, Control)
+        ClientSize = New Size(pageControl.Width, pageControl.Height + 72)
         pageControl.Dock = DockStyle.Fill
         Dim bar As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .Height = 32, .FlowDirection = FlowDirection.RightToLeft}
         bar.Controls.AddRange({ApplyButton, CancelButtonControl, OkButton})
