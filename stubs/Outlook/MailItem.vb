@@ -195,26 +195,6 @@ Namespace Microsoft.Office.Interop.Outlook
             WriteTo(m_file)
             If oldFile <> "" Then IO.File.Delete(oldFile)
         End Sub
-
-        Public Sub Save()
-            If m_file <> "" Then WriteTo(m_file)
-        End Sub
-
-        Public Sub Delete()
-            If m_file <> "" Then IO.File.Delete(m_file)
-        End Sub
-
-        Public Function Move(ByVal destFldr As MAPIFolder) As Object
-            Dim target As String = Mailbox.NewItemFile(destFldr.Directory)
-            IO.File.Move(m_file, target)
-            Return Load(target)
-        End Function
-
-        Public Function Copy() As Object
-            Dim target As String = Mailbox.NewItemFile(IO.Path.GetDirectoryName(m_file))
-            IO.File.Copy(m_file, target)
-            Return Load(target)
-        End Function
     End Class
 
     Public Class MeetingItem

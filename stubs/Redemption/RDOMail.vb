@@ -116,12 +116,6 @@ Public Class AddressEntry
             Return "SMTP"
         End Get
     End Property
-
-    Public ReadOnly Property ID As String
-        Get
-            Return Outlook.Mailbox.IdOf(IO.Path.Combine(Outlook.Mailbox.Root, m_entry))
-        End Get
-    End Property
 End Class
 
 Public Class RDOAddressEntry

@@ -129,12 +129,6 @@ Public Class RDOStores
             Return New RDOStore(m_dirs(CInt(index) - 1))
         End Get
     End Property
-
-    Public ReadOnly Property DefaultStore() As RDOStore
-        Get
-            Return New RDOStore(Outlook.Mailbox.DefaultStoreDir())
-        End Get
-    End Property
 End Class
 
 Public Class RDOStore
@@ -167,10 +161,4 @@ Public Class RDOStore
             Return New RDOFolder2(m_dir)
         End Get
     End Property
-
-    Public Function GetDefaultFolder(ByVal folderType As Integer) As RDOFolder
-        Dim dir As String = Outlook.Mailbox.DefaultFolderDir(m_dir, folderType)
-        If dir = "" Then Throw New Runtime.InteropServices.COMException("The default folder does not exist.")
-        Return New RDOFolder2(dir)
-    End Function
 End Class
