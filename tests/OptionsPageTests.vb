@@ -10,23 +10,21 @@ Public Class OptionsPageTests
     Private Const Customers As String = "Sales Archive\Customers"
 
     Private Shared Sub Run(ByVal body As Action(Of TestEnv, Host, DialogWatcher))
-        RunOnUi(Sub()
-                    Using env As New TestEnv, watcher As New DialogWatcher
-                        env.AddStore(Jane, "Jane Doe <jane@example.com>", True, "Inbox\Projects", "Archive", "Sent Items", "Deleted Items")
-                        env.AddStore("Sales Archive", "Sales Team <sales@example.com>", False, "Sent Items", "Customers")
-                        IO.File.WriteAllLines(IO.Path.Combine(env.MailboxRoot, "addressbook.txt"), {"Bob Smith <bob@example.com>", "Sales Team <sales@example.com>"})
-                        Dim host As New Host
-                        host.StartAddIn()
-                        Try
-                            body(env, host, watcher)
-                        Finally
-                            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                f.Close()
-                            Next
-                            host.Quit()
-                        End Try
-                    End Using
-                End Sub)
+        RunInEnv(Sub(env, watcher)
+            env.AddStore(Jane, "Jane Doe <jane@example.com>", True, "Inbox\Projects", "Archive", "Sent Items", "Deleted Items")
+            env.AddStore("Sales Archive", "Sales Team <sales@example.com>", False, "Sent Items", "Customers")
+            IO.File.WriteAllLines(IO.Path.Combine(env.MailboxRoot, "addressbook.txt"), {"Bob Smith <bob@example.com>", "Sales Team <sales@example.com>"})
+            Dim host As New Host
+            host.StartAddIn()
+            Try
+                body(env, host, watcher)
+            Finally
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                    f.Close()
+                Next
+                host.Quit()
+            End Try
+        End Sub)
     End Sub
 
     ''' <summary>Opens the host's options dialog on a tab of the page.</summary>
@@ -95,14 +93,6 @@ Public Class OptionsPageTests
                          End Sub
     End Sub
 
-    Private Shared Function FolderId(ByVal env As TestEnv, ByVal folder As String) As String
-        Return Outlook.Mailbox.IdOf(IO.Path.Combine(env.MailboxRoot, folder.Replace("\"c, IO.Path.DirectorySeparatorChar)))
-    End Function
-
-    Private Shared Function Subjects(ByVal env As TestEnv, ByVal folder As String) As String()
-        Return env.ItemsIn(folder).Select(Function(f) Outlook.MailItem.Load(f).Subject).OrderBy(Function(s) s).ToArray()
-    End Function
-
     ''' <summary>Sends a mail from the host and lets the host poll Sent Items, so the add-in files it.</summary>
     Private Shared Sub Send(ByVal host As Host, ByVal subject As String, ByVal [to] As String)
         Dim item As Object = host.App.CreateItem(Outlook.OlItemType.olMailItem)
@@ -125,8 +115,8 @@ Public Class OptionsPageTests
         End If
         env.SetSetting(key & kind & "FolderCount", "1")
         env.SetSetting(key & kind & "FolderName1", folder)
-        env.SetSetting(key & kind & "FolderEntryId1", FolderId(env, folder))
-        env.SetSetting(key & kind & "FolderStoreId1", FolderId(env, folder.Split("\"c)(0)))
+        env.SetSetting(key & kind & "FolderEntryId1", env.FolderId(folder))
+        env.SetSetting(key & kind & "FolderStoreId1", env.FolderId(folder.Split("\"c)(0)))
     End Sub
 
     <Fact>
@@ -174,8 +164,8 @@ Public Class OptionsPageTests
                 Assert.True(dialog.ApplyButton.Enabled)
                 dialog.OkButton.PerformClick()
                 Assert.Equal(Customers, env.Setting("MoveToFolderName"))
-                Assert.Equal(FolderId(env, Customers), env.Setting("MoveToFolderEntryId"))
-                Assert.Equal(FolderId(env, "Sales Archive"), env.Setting("MoveToFolderStoreId"))
+                Assert.Equal(env.FolderId(Customers), env.Setting("MoveToFolderEntryId"))
+                Assert.Equal(env.FolderId("Sales Archive"), env.Setting("MoveToFolderStoreId"))
 
                 ' The box takes only backspace.
                 Dim typed As New KeyPressEventArgs("x"c), backspace As New KeyPressEventArgs(ChrW(8))
@@ -203,7 +193,7 @@ Public Class OptionsPageTests
                 Dim key As String = keywords.Rows(0).Cells(0).Value.ToString()
                 Assert.Equal({key & "|invoice, receipt|" & Projects}, GridRows(keywords))
                 Assert.Equal("invoice, receipt", env.Setting(key & "Keywords"))
-                Assert.Equal(FolderId(env, Projects), env.Setting(key & "KeywordFolderEntryId1"))
+                Assert.Equal(env.FolderId(Projects), env.Setting(key & "KeywordFolderEntryId1"))
 
                 OnDialog(watcher, "frmKeyword", Sub(f)
                                                     Ctl(Of TextBox)(f, "KeywordNames").Text = "invoice, budget"
@@ -216,7 +206,7 @@ Public Class OptionsPageTests
                 Ctl(Of ComboBox)(dialog, "cboOrder1").SelectedIndex = 2
                 dialog.OkButton.PerformClick()
                 Send(host, "Budget for March", "Bob Smith <bob@example.com>")
-                Assert.Equal({"Budget for March"}, Subjects(env, Projects))
+                Assert.Equal({"Budget for March"}, env.Subjects(Projects))
 
                 dialog = Options(host, 2)
                 Menu(Grid(dialog, "grdKeywords"), "&Delete", 1)
@@ -268,8 +258,8 @@ Public Class OptionsPageTests
                 dialog.OkButton.PerformClick()
                 Send(host, "To Carol", "Carol King <carol@example.com>")
                 Send(host, "To the sales team", "Team <sales@example.com>")
-                Assert.Equal({"To Carol"}, Subjects(env, Customers))
-                Assert.Equal({"To the sales team"}, Subjects(env, Projects))
+                Assert.Equal({"To Carol"}, env.Subjects(Customers))
+                Assert.Equal({"To the sales team"}, env.Subjects(Projects))
                 Assert.Equal(2, watcher.Messages.Count)
             End Sub)
     End Sub
@@ -279,7 +269,7 @@ Public Class OptionsPageTests
         Run(Sub(env, host, watcher)
                 env.SetSetting("FromAccount2", "old@example.com")
                 env.SetSetting("FromOutlookFolderName2", Projects)
-                env.SetSetting("FromOutlookFolderEntryId2", FolderId(env, Projects))
+                env.SetSetting("FromOutlookFolderEntryId2", env.FolderId(Projects))
                 Dim dialog As OptionsDialog = Options(host, 1)
                 Click(dialog, "cmdManageOverrides")
                 Dim overridesForm As Form = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "frmOverrides")
@@ -291,7 +281,7 @@ Public Class OptionsPageTests
                 Assert.Equal(Customers, Ctl(Of Control)(overridesForm, "txtFromOutlookFolder1").Text)
                 Ctl(Of Control)(overridesForm, "txtFromAccount2").Text = ""
                 Click(overridesForm, "cmdOk")
-                Assert.Equal({"*@partner.example.com", Customers, FolderId(env, Customers), FolderId(env, "Sales Archive")},
+                Assert.Equal({"*@partner.example.com", Customers, env.FolderId(Customers), env.FolderId("Sales Archive")},
                              {"FromAccount1", "FromOutlookFolderName1", "FromOutlookFolderEntryId1", "FromOutlookFolderStoreId1"}.Select(Function(s) env.Setting(s)))
                 Assert.Equal({"", "", "", ""}, {"FromAccount2", "FromOutlookFolderName2", "FromOutlookFolderEntryId2", "FromOutlookFolderStoreId2"}.Select(Function(s) env.Setting(s)))
 
@@ -300,7 +290,7 @@ Public Class OptionsPageTests
                 item.Subject = "From a partner" : item.To = "Bob Smith <bob@example.com>" : item.From = "Rep <rep@partner.example.com>"
                 item.Send()
                 host.Engine.Poll()
-                Assert.Equal({"From a partner"}, Subjects(env, Customers))
+                Assert.Equal({"From a partner"}, env.Subjects(Customers))
                 Assert.Empty(watcher.Messages)
             End Sub)
     End Sub
@@ -342,7 +332,7 @@ Public Class OptionsPageTests
                 watcher.OnForm = Sub(f)
                                      If TypeOf f Is Outlook.FolderPickerDialog Then
                                          pickerShown = True
-                                         Pick(f, If(Subjects(env, Jane & "\Archive").Length > 0, Jane & "\Archive", Jane & "\Inbox"))
+                                         Pick(f, If(env.Subjects(Jane & "\Archive").Length > 0, Jane & "\Archive", Jane & "\Inbox"))
                                      End If
                                  End Sub
                 Ctl(Of CheckBox)(dialog, "chkIgnoreCC").CheckState = CheckState.Checked
@@ -354,8 +344,8 @@ Public Class OptionsPageTests
                 Click(dialog, "cmdRunNow")
                 Assert.True(pickerShown)
                 Assert.Equal("Done.  Moved 2 items.", status.Text)
-                Assert.Equal({"invoice 1", "invoice 2"}, Subjects(env, Projects))
-                Assert.Equal({"lunch"}, Subjects(env, Jane & "\Inbox"))
+                Assert.Equal({"invoice 1", "invoice 2"}, env.Subjects(Projects))
+                Assert.Equal({"lunch"}, env.Subjects(Jane & "\Inbox"))
                 Assert.Equal("Run Now", Ctl(Of Button)(dialog, "cmdRunNow").Text)
 
                 ' Cancel: clicked while the first item is being organized.
@@ -371,8 +361,8 @@ Public Class OptionsPageTests
                                                End Sub
                 Click(dialog, "cmdRunNow")
                 Assert.Equal("Cancelled.  Moved 1 items.", status.Text)
-                Assert.Equal(2, Subjects(env, Jane & "\Archive").Length)
-                Assert.Equal(3, Subjects(env, Projects).Length)
+                Assert.Equal(2, env.Subjects(Jane & "\Archive").Length)
+                Assert.Equal(3, env.Subjects(Projects).Length)
                 Assert.Equal("Off", env.Setting("RunNow"))
                 Assert.Single(watcher.Messages)
             End Sub)

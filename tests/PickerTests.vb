@@ -7,18 +7,16 @@ Public Class PickerTests
     Private Const Jane As String = "Mailbox - Jane Doe"
 
     Private Shared Sub Run(ByVal body As Action(Of TestEnv, Host, DialogWatcher))
-        RunOnUi(Sub()
-                    Using env As New TestEnv, watcher As New DialogWatcher
-                        env.AddStore(Jane, "Jane Doe <jane@example.com>", True, "Archive", "Inbox\Projects", "Sent Items", "Deleted Items")
-                        env.AddStore("Sales Archive", "Sales Team <sales@example.com>", False, "Customers\Key Accounts")
-                        Dim host As New Host
-                        host.StartAddIn()
-                        UpdateIndexTests.RunMainForm(watcher)
-                        watcher.Messages.Clear()
-                        body(env, host, watcher)
-                        host.Quit()
-                    End Using
-                End Sub)
+        RunInEnv(Sub(env, watcher)
+            env.AddStore(Jane, "Jane Doe <jane@example.com>", True, "Archive", "Inbox\Projects", "Sent Items", "Deleted Items")
+            env.AddStore("Sales Archive", "Sales Team <sales@example.com>", False, "Customers\Key Accounts")
+            Dim host As New Host
+            host.StartAddIn()
+            UpdateIndexTests.RunMainForm(watcher)
+            watcher.Messages.Clear()
+            body(env, host, watcher)
+            host.Quit()
+        End Sub)
     End Sub
 
     ''' <summary>Opens a compose window, clicks Send And File and hands the picker to drive.</summary>
@@ -40,10 +38,6 @@ Public Class PickerTests
         Return Node(found.Nodes, path.Skip(1).ToArray())
     End Function
 
-    Private Shared Function Subjects(ByVal env As TestEnv, ByVal folder As String) As String()
-        Return env.ItemsIn(folder).Select(Function(f) Outlook.MailItem.Load(f).Subject).OrderBy(Function(s) s).ToArray()
-    End Function
-
     <Fact>
     Public Sub SendAndFileSendsTheMailIntoTheChosenFolder()
         Run(Sub(env, host, watcher)
@@ -54,7 +48,7 @@ Public Class PickerTests
                                                                 picker.cmdOK.PerformClick()
                                                             End Sub)
                 Assert.Equal("Bob Smith <bob@example.com> | Filed on send", shown)
-                Assert.Equal({"Filed on send"}, Subjects(env, Jane & "\Archive"))
+                Assert.Equal({"Filed on send"}, env.Subjects(Jane & "\Archive"))
                 Assert.Empty(env.ItemsIn(Jane & "\Sent Items"))
                 Assert.Equal("1", GetSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftwareWord", "SendItNow", ""))
                 Assert.Empty(watcher.Messages)
@@ -79,8 +73,8 @@ Public Class PickerTests
                 env.SetSetting("MoveWanted", "1")
                 SendAndFile(host, watcher, "Cancelled", Sub(picker) picker.cmdCancel.PerformClick())
                 SendAndFile(host, watcher, "Deleted", Sub(picker) picker.cmdDeleteTheEmail.PerformClick())
-                Assert.Equal({"Cancelled", "Copied later"}, Subjects(env, Jane & "\Sent Items"))
-                Assert.Equal({"Deleted"}, Subjects(env, Jane & "\Deleted Items"))
+                Assert.Equal({"Cancelled", "Copied later"}, env.Subjects(Jane & "\Sent Items"))
+                Assert.Equal({"Deleted"}, env.Subjects(Jane & "\Deleted Items"))
                 Assert.Empty(watcher.Messages)
             End Sub)
     End Sub
@@ -101,8 +95,8 @@ Public Class PickerTests
                     compose.SendIt()
                     host.Engine.Poll()
                 Next
-                Assert.Equal({"to Archive"}, Subjects(env, Jane & "\Archive"))
-                Assert.Equal({"to nowhere", "to Sent Items"}, Subjects(env, Jane & "\Sent Items"))
+                Assert.Equal({"to Archive"}, env.Subjects(Jane & "\Archive"))
+                Assert.Equal({"to nowhere", "to Sent Items"}, env.Subjects(Jane & "\Sent Items"))
                 Assert.Empty(watcher.Messages)
             End Sub)
     End Sub
@@ -112,8 +106,8 @@ Public Class PickerTests
         Run(Sub(env, host, watcher)
                 env.SetSetting("MRUFolder1", "\\Sales Archive\Gone")
                 env.SetSetting("MRUFolder2", "\\" & Jane & "\Inbox\Projects")
-                env.SetSetting("MRUEntryId2", Outlook.Mailbox.IdOf(IO.Path.Combine(env.MailboxRoot, Jane, "Inbox", "Projects")))
-                env.SetSetting("MRUStoreId2", Outlook.Mailbox.IdOf(IO.Path.Combine(env.MailboxRoot, Jane)))
+                env.SetSetting("MRUEntryId2", env.FolderId(Jane & "\Inbox\Projects"))
+                env.SetSetting("MRUStoreId2", env.StoreId(Jane))
                 Dim seen As New List(Of String)
                 SendAndFile(host, watcher, "new folder", Sub(picker)
                                                              Dim tree As TreeNodeCollection = picker.TreeView1.Nodes
@@ -135,13 +129,13 @@ Public Class PickerTests
                                                          End Sub)
                 Assert.Equal({Jane & ",Sales Archive", "Archive,Deleted Items,Inbox,Sent Items", "1 True", "\\" & Jane & "\Inbox\Projects",
                               "7 \\" & Jane & "\Archive", Jane & "\Inbox\Receipts"}, seen)
-                Assert.Equal({"new folder"}, Subjects(env, Jane & "\Inbox\Receipts"))
+                Assert.Equal({"new folder"}, env.Subjects(Jane & "\Inbox\Receipts"))
                 Assert.Equal("\\" & Jane & "\Inbox\Receipts", env.Setting("MRUFolder1"))
                 Assert.Equal("\\" & Jane & "\Inbox\Projects", env.Setting("MRUFolder2"))
 
                 ' A double-click on a recent folder picks it.
                 SendAndFile(host, watcher, "recent", Sub(picker) GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(picker.txtMRUFolder2, {EventArgs.Empty}))
-                Assert.Equal({"recent"}, Subjects(env, Jane & "\Inbox\Projects"))
+                Assert.Equal({"recent"}, env.Subjects(Jane & "\Inbox\Projects"))
 
                 ' The mail client's own dialog instead, when wanted.
                 SaveSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "UseNativeOutlookPickFolders", "1")
@@ -154,7 +148,7 @@ Public Class PickerTests
                 Dim compose As ComposeForm = host.NewMail()
                 compose.Fields("Subject").Text = "native"
                 compose.AddInButtons(0).PerformClick()
-                Assert.Equal({"native"}, Subjects(env, "Sales Archive\Customers"))
+                Assert.Equal({"native"}, env.Subjects("Sales Archive\Customers"))
                 Assert.Empty(watcher.Messages)
             End Sub)
     End Sub

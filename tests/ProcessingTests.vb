@@ -5,19 +5,11 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
 Public Class ProcessingTests
     Private Const Jane As String = "Mailbox - Jane Doe"
 
-    Private Shared Function FolderId(ByVal env As TestEnv, ByVal folder As String) As String
-        Return Outlook.Mailbox.IdOf(IO.Path.Combine(env.MailboxRoot, folder.Replace("\"c, IO.Path.DirectorySeparatorChar)))
-    End Function
-
-    Private Shared Function StoreId(ByVal env As TestEnv, ByVal folder As String) As String
-        Return Outlook.Mailbox.IdOf(IO.Path.Combine(env.MailboxRoot, folder.Split("\"c)(0)))
-    End Function
-
     ''' <summary>Saves a folder under the names the options page uses: prefix + Name/EntryId/StoreId + suffix.</summary>
     Private Shared Sub SetFolder(ByVal env As TestEnv, ByVal prefix As String, ByVal suffix As String, ByVal folder As String)
         env.SetSetting(prefix & "Name" & suffix, folder)
-        env.SetSetting(prefix & "EntryId" & suffix, FolderId(env, folder))
-        env.SetSetting(prefix & "StoreId" & suffix, StoreId(env, folder))
+        env.SetSetting(prefix & "EntryId" & suffix, env.FolderId(folder))
+        env.SetSetting(prefix & "StoreId" & suffix, env.StoreId(folder))
     End Sub
 
     ''' <summary>Sends a mail from the host as the compose window does, then lets the host poll.</summary>
@@ -30,22 +22,15 @@ Public Class ProcessingTests
         host.Engine.Poll()
     End Sub
 
-    ''' <summary>The subjects of the items in a folder.</summary>
-    Private Shared Function Subjects(ByVal env As TestEnv, ByVal folder As String) As String()
-        Return env.ItemsIn(folder).Select(Function(f) Outlook.MailItem.Load(f).Subject).OrderBy(Function(s) s).ToArray()
-    End Function
-
     Private Shared Sub Run(ByVal body As Action(Of TestEnv, Host, DialogWatcher))
-        RunOnUi(Sub()
-                    Using env As New TestEnv, watcher As New DialogWatcher
-                        env.AddStore(Jane, "Jane Doe <jane@example.com>", True, "Inbox\Projects", "Inbox\Budget", "Sent Items", "Deleted Items")
-                        env.AddStore("Sales Archive", "Sales Team <sales@example.com>", False, "Sent Items", "Customers")
-                        Dim host As New Host
-                        host.StartAddIn()
-                        body(env, host, watcher)
-                        host.Quit()
-                    End Using
-                End Sub)
+        RunInEnv(Sub(env, watcher)
+            env.AddStore(Jane, "Jane Doe <jane@example.com>", True, "Inbox\Projects", "Inbox\Budget", "Sent Items", "Deleted Items")
+            env.AddStore("Sales Archive", "Sales Team <sales@example.com>", False, "Sent Items", "Customers")
+            Dim host As New Host
+            host.StartAddIn()
+            body(env, host, watcher)
+            host.Quit()
+        End Sub)
     End Sub
 
     <Fact>
@@ -57,20 +42,20 @@ Public Class ProcessingTests
                 SetFolder(env, "FromOutlookFolder", "2", Jane & "\Inbox\Budget")
                 Send(host, "override by address", from:="Rep <rep@partner.example.com>")
                 Send(host, "account sent items", from:="Sales Team <sales@example.com>")
-                Assert.Equal({"override by address"}, Subjects(env, "Sales Archive\Customers"))
-                Assert.Equal({"account sent items"}, Subjects(env, "Sales Archive\Sent Items"))
+                Assert.Equal({"override by address"}, env.Subjects("Sales Archive\Customers"))
+                Assert.Equal({"account sent items"}, env.Subjects("Sales Archive\Sent Items"))
 
                 Send(host, "override by name")
-                Assert.Equal({"override by name"}, Subjects(env, Jane & "\Inbox\Budget"))
+                Assert.Equal({"override by name"}, env.Subjects(Jane & "\Inbox\Budget"))
 
                 ' With no override and no other account, the default folder takes it unless it is Sent Items.
                 env.SetSetting("FromAccount2", "")
                 Send(host, "stays in sent items")
-                Assert.Equal({"stays in sent items"}, Subjects(env, Jane & "\Sent Items"))
+                Assert.Equal({"stays in sent items"}, env.Subjects(Jane & "\Sent Items"))
                 SetFolder(env, "MoveToFolder", "", Jane & "\Inbox\Projects")
                 env.SetSetting("SharedDefaults", "0")
                 Send(host, "default folder", from:="Sales Team <sales@example.com>")
-                Assert.Equal({"default folder"}, Subjects(env, Jane & "\Inbox\Projects"))
+                Assert.Equal({"default folder"}, env.Subjects(Jane & "\Inbox\Projects"))
                 Assert.Empty(watcher.Messages)
             End Sub)
     End Sub
@@ -83,8 +68,8 @@ Public Class ProcessingTests
                 env.SetSetting("FromAccount4", "*")
                 SetFolder(env, "FromOutlookFolder", "4", Jane & "\Inbox\Budget")
                 Send(host, "on behalf", onBehalfOf:="Sales Team <sales@example.com>")
-                Assert.Equal({"on behalf"}, Subjects(env, "Sales Archive\Customers"))
-                Assert.Empty(Subjects(env, Jane & "\Inbox\Budget"))
+                Assert.Equal({"on behalf"}, env.Subjects("Sales Archive\Customers"))
+                Assert.Empty(env.Subjects(Jane & "\Inbox\Budget"))
             End Sub)
     End Sub
 
@@ -98,15 +83,15 @@ Public Class ProcessingTests
                 Send(host, "The BUDGET for 2027")
                 Send(host, "No subject match", body:="see the forecast attached")
                 Send(host, "unrelated")
-                Assert.Equal({"No subject match", "The BUDGET for 2027"}, Subjects(env, Jane & "\Inbox\Budget"))
-                Assert.Equal({"unrelated"}, Subjects(env, Jane & "\Sent Items"))
+                Assert.Equal({"No subject match", "The BUDGET for 2027"}, env.Subjects(Jane & "\Inbox\Budget"))
+                Assert.Equal({"unrelated"}, env.Subjects(Jane & "\Sent Items"))
                 Assert.Empty(watcher.Messages)
 
                 env.SetSetting("ProjKeywords", "(open")
                 env.SetSetting("ProjKeywordFolderCount", "1")
                 SetFolder(env, "ProjKeywordFolder", "1", Jane & "\Inbox\Projects")
                 Send(host, "an (open question")
-                Assert.Equal({"an (open question"}, Subjects(env, Jane & "\Inbox\Projects"))
+                Assert.Equal({"an (open question"}, env.Subjects(Jane & "\Inbox\Projects"))
                 Assert.NotEmpty(watcher.Messages)
             End Sub)
     End Sub
@@ -127,9 +112,9 @@ Public Class ProcessingTests
                 Send(host, "cc counts", [to]:="Nobody <nobody@example.com>", cc:="Bob Smith <bob@example.com>")
                 env.SetSetting("IgnoreCC", "1")
                 Send(host, "cc ignored", [to]:="Nobody <nobody@example.com>", cc:="Bob Smith <bob@example.com>")
-                Assert.Equal({"by name", "by quoted name", "cc counts"}, Subjects(env, "Sales Archive\Customers"))
-                Assert.Equal({"by address"}, Subjects(env, Jane & "\Inbox\Projects"))
-                Assert.Equal({"cc ignored"}, Subjects(env, Jane & "\Sent Items"))
+                Assert.Equal({"by name", "by quoted name", "cc counts"}, env.Subjects("Sales Archive\Customers"))
+                Assert.Equal({"by address"}, env.Subjects(Jane & "\Inbox\Projects"))
+                Assert.Equal({"cc ignored"}, env.Subjects(Jane & "\Sent Items"))
                 Assert.Empty(watcher.Messages)
             End Sub)
     End Sub
@@ -151,9 +136,9 @@ Public Class ProcessingTests
                 Send(host, "budget meeting", messageClass:="IPM.Schedule.Meeting.Request")
                 env.SetSetting("RunNow", "On")
                 Send(host, "budget while running now")
-                Assert.Equal({"budget for Bob"}, Subjects(env, Jane & "\Inbox\Projects"))
-                Assert.Equal({"budget for Carol"}, Subjects(env, Jane & "\Inbox\Budget"))
-                Assert.Equal({"budget meeting", "budget while running now"}, Subjects(env, Jane & "\Sent Items"))
+                Assert.Equal({"budget for Bob"}, env.Subjects(Jane & "\Inbox\Projects"))
+                Assert.Equal({"budget for Carol"}, env.Subjects(Jane & "\Inbox\Budget"))
+                Assert.Equal({"budget meeting", "budget while running now"}, env.Subjects(Jane & "\Sent Items"))
                 Dim log As String = IO.File.ReadAllText(host.Engine.LogFile)
                 Assert.Contains("Reasoning: 1", log)
                 Assert.Contains("Reasoning: 3", log)
@@ -166,16 +151,16 @@ Public Class ProcessingTests
                 SetFolder(env, "MoveToFolder", "", Jane & "\Inbox\Projects")
                 env.SetSetting("MoveWanted", "0")
                 Send(host, "copied")
-                Assert.Equal({"copied"}, Subjects(env, Jane & "\Inbox\Projects"))
-                Assert.Equal({"copied"}, Subjects(env, Jane & "\Sent Items"))
+                Assert.Equal({"copied"}, env.Subjects(Jane & "\Inbox\Projects"))
+                Assert.Equal({"copied"}, env.Subjects(Jane & "\Sent Items"))
 
                 env.SetSetting("MoveWanted", "1")
                 Dim item As Object = host.App.CreateItem(Outlook.OlItemType.olMailItem)
                 item.Subject = "own folder"
-                item.SaveSentMessageFolder = host.App.Session.GetFolderFromID(FolderId(env, Jane & "\Inbox\Budget"))
+                item.SaveSentMessageFolder = host.App.Session.GetFolderFromID(env.FolderId(Jane & "\Inbox\Budget"))
                 item.Send()
-                host.AddIn.YSItemEvent(EventSelectors.EventSelectorType.ePollingCreation, item, False, FolderId(env, Jane & "\Sent Items"), StoreId(env, Jane))
-                Assert.Equal({"own folder"}, Subjects(env, Jane & "\Inbox\Budget"))
+                host.AddIn.YSItemEvent(EventSelectors.EventSelectorType.ePollingCreation, item, False, env.FolderId(Jane & "\Sent Items"), env.StoreId(Jane))
+                Assert.Equal({"own folder"}, env.Subjects(Jane & "\Inbox\Budget"))
                 Assert.Contains("Reasoning: 2", IO.File.ReadAllText(host.Engine.LogFile))
             End Sub)
     End Sub

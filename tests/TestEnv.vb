@@ -56,6 +56,21 @@ Public Class TestEnv
         Return IO.Directory.GetFiles(IO.Path.Combine(MailboxRoot, folder.Replace("\"c, IO.Path.DirectorySeparatorChar)))
     End Function
 
+    ''' <summary>The subjects of the items in a mailbox folder, sorted.</summary>
+    Public Function Subjects(ByVal folder As String) As String()
+        Return ItemsIn(folder).Select(Function(f) Microsoft.Office.Interop.Outlook.MailItem.Load(f).Subject).OrderBy(Function(s) s).ToArray()
+    End Function
+
+    ''' <summary>The entry id of a mailbox folder ("Store\Folder").</summary>
+    Public Function FolderId(ByVal folder As String) As String
+        Return Microsoft.Office.Interop.Outlook.Mailbox.IdOf(IO.Path.Combine(MailboxRoot, folder.Replace("\"c, IO.Path.DirectorySeparatorChar)))
+    End Function
+
+    ''' <summary>The store id of the store a mailbox folder ("Store\Folder") is in.</summary>
+    Public Function StoreId(ByVal folder As String) As String
+        Return FolderId(folder.Split("\"c)(0))
+    End Function
+
     Public Sub SetSetting(ByVal key As String, ByVal value As String)
         SaveSetting(CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer", key, value)
     End Sub
@@ -131,6 +146,15 @@ Public Module Ui
         t.Start()
         Return t
     End Function
+
+    ''' <summary>Runs a test body on the UI thread with its own TestEnv and DialogWatcher.</summary>
+    Public Sub RunInEnv(ByVal body As Action(Of TestEnv, DialogWatcher))
+        RunOnUi(Sub()
+                    Using env As New TestEnv, watcher As New DialogWatcher
+                        body(env, watcher)
+                    End Using
+                End Sub)
+    End Sub
 
     Public Sub RunOnUi(ByVal body As Action)
         Dim failure As Exception = Nothing

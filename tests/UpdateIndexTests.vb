@@ -33,8 +33,7 @@ Public Class UpdateIndexTests
 
     <Fact>
     Public Sub RebuildWritesOneRowPerFolderThenSaysDoneAndCloses()
-        RunOnUi(Sub()
-        Using env As New TestEnv, watcher As New DialogWatcher
+        RunInEnv(Sub(env, watcher)
             Dim index As String = MakeMailbox(env)
             Dim seen As List(Of String) = RunMainForm(watcher)
 
@@ -54,14 +53,12 @@ Public Class UpdateIndexTests
             Assert.Equal("0", env.Setting("RebuildingIndexStatus"))
             ' The process priority goes to Windows calls that are not to be had here: reported, and the run goes on.
             Assert.Contains("SentOrganizer.ProcessPrioritySet", watcher.Messages)
-        End Using
         End Sub)
     End Sub
 
     <Fact>
     Public Sub PublicFoldersAreSkippedUnlessWanted()
-        RunOnUi(Sub()
-        Using env As New TestEnv, watcher As New DialogWatcher
+        RunInEnv(Sub(env, watcher)
             Dim index As String = MakeMailbox(env)
             env.AddStore("Public Folders", "Public Folders <public@example.com>", False, "All Public Folders\Announcements")
             RunMainForm(watcher)
@@ -71,45 +68,38 @@ Public Class UpdateIndexTests
             env.SetSetting("IndexPublicFoldersWanted", "1")
             RunMainForm(watcher)
             Assert.Contains("FullName='Announcements' FolderPath='\\Public Folders\All Public Folders\Announcements'", IO.File.ReadAllText(index))
-        End Using
         End Sub)
     End Sub
 
     <Fact>
     Public Sub CancelDuringARunLeavesTheIndexUnwritten()
-        RunOnUi(Sub()
-        Using env As New TestEnv, watcher As New DialogWatcher
+        RunInEnv(Sub(env, watcher)
             Dim index As String = MakeMailbox(env)
             RunMainForm(watcher, Sub(form) form.BeginInvoke(New Action(Sub() form.cmdCancel.PerformClick())))
             Assert.False(IO.File.Exists(index))
-        End Using
         End Sub)
     End Sub
 
     <Fact>
     Public Sub KeepGoingWantedOffStopsTheScanAndSaysCancelled()
-        RunOnUi(Sub()
-        Using env As New TestEnv, watcher As New DialogWatcher
+        RunInEnv(Sub(env, watcher)
             Dim index As String = MakeMailbox(env)
             env.SetSetting("KeepGoingWanted", "0")
             Dim seen As List(Of String) = RunMainForm(watcher)
             Assert.False(IO.File.Exists(index))
             Assert.Equal("Cancelled.  The index was not updated.", seen.Last(Function(s) s.StartsWith("Done") OrElse s.StartsWith("Cancelled")))
-        End Using
         End Sub)
     End Sub
 
     <Fact>
     Public Sub HideKeepsTheWindowHiddenWhileTheRebuildGoesOn()
-        RunOnUi(Sub()
-        Using env As New TestEnv, watcher As New DialogWatcher
+        RunInEnv(Sub(env, watcher)
             Dim index As String = MakeMailbox(env)
             Dim seen As List(Of String) = RunMainForm(watcher, Sub(form) form.BeginInvoke(New Action(Sub() form.cmdHide.PerformClick())))
             Assert.Equal("Visible=False", seen.Last(Function(s) s.StartsWith("Visible")))
             Assert.DoesNotContain("Visible=True", seen.SkipWhile(Function(s) s <> "Visible=False"))
             Assert.Equal("0", env.Setting("UpdateIndexVisible"))
             Assert.Equal(6, IO.File.ReadAllLines(index).Count(Function(l) l.Contains("<z:row")))
-        End Using
         End Sub)
     End Sub
 End Class
