@@ -103,6 +103,11 @@ Public Class OptionsPageTests
 
     ''' <summary>Saves a keyword rule or a contact rule as the page's dialogs save it.</summary>
     Private Shared Sub SaveRule(ByVal env As TestEnv, ByVal key As String, ByVal kind As String, ByVal text As String, ByVal folder As String)
+        ' In the order the dialogs write them: the folder when it is picked, then the text on OK.
+        env.SetSetting(key & kind & "FolderCount", "1")
+        env.SetSetting(key & kind & "FolderName1", folder)
+        env.SetSetting(key & kind & "FolderEntryId1", env.FolderId(folder))
+        env.SetSetting(key & kind & "FolderStoreId1", env.FolderId(folder.Split("\"c)(0)))
         If kind = "Keyword" Then
             env.SetSetting(key & "Keywords", text)
         Else
@@ -113,10 +118,6 @@ Public Class OptionsPageTests
                 env.SetSetting(key & "AssocContactTag" & i, names(i - 1))
             Next
         End If
-        env.SetSetting(key & kind & "FolderCount", "1")
-        env.SetSetting(key & kind & "FolderName1", folder)
-        env.SetSetting(key & kind & "FolderEntryId1", env.FolderId(folder))
-        env.SetSetting(key & kind & "FolderStoreId1", env.FolderId(folder.Split("\"c)(0)))
     End Sub
 
     <Fact>
@@ -328,21 +329,25 @@ Public Class OptionsPageTests
                 Next
                 Dim dialog As OptionsDialog = Options(host)
                 Dim status As Label = Ctl(Of Label)(dialog, "lblSubject")
-                Dim pickerShown As Boolean = False
+                Dim pickerShown As Integer = 0
                 watcher.OnForm = Sub(f)
                                      If TypeOf f Is Outlook.FolderPickerDialog Then
-                                         pickerShown = True
+                                         pickerShown += 1
+                                         ' The first time, Esc: the form's CancelButton.
+                                         If pickerShown = 1 Then DirectCast(f, Outlook.FolderPickerDialog).CancelButtonControl.PerformClick() : Return
                                          Pick(f, If(env.Subjects(Jane & "\Archive").Length > 0, Jane & "\Archive", Jane & "\Inbox"))
                                      End If
                                  End Sub
                 Ctl(Of CheckBox)(dialog, "chkIgnoreCC").CheckState = CheckState.Checked
                 Click(dialog, "cmdRunNow")
                 Assert.Equal({"Sent Items Organizer"}, watcher.Messages)
-                Assert.False(pickerShown)
+                Assert.Equal(0, pickerShown)
 
                 dialog.ApplyButton.PerformClick()
                 Click(dialog, "cmdRunNow")
-                Assert.True(pickerShown)
+                Assert.Equal("Run Now", Ctl(Of Button)(dialog, "cmdRunNow").Text)
+                Click(dialog, "cmdRunNow")
+                Assert.Equal(2, pickerShown)
                 Assert.Equal("Done.  Moved 2 items.", status.Text)
                 Assert.Equal({"invoice 1", "invoice 2"}, env.Subjects(Projects))
                 Assert.Equal({"lunch"}, env.Subjects(Jane & "\Inbox"))
@@ -407,23 +412,24 @@ Public Class OptionsPageTests
     <Fact>
     Public Sub RowCollectionsLoadOneRowPerRuleFromSettings()
         Run(Sub(env, host, watcher)
-                SaveRule(env, "101", "Keyword", "invoice, receipt", Projects)
-                SaveRule(env, "303", "Assoc", "Bob Smith", Customers)
+                Dim archive As String = Jane & "\Archive", deleted As String = Jane & "\Deleted Items"
+                Dim rules As String() = {"101|Keyword|invoice, receipt|" & Projects, "202|Keyword|budget|" & Customers, "303|Keyword|travel|" & archive,
+                                         "404|Assoc|Bob Smith|" & Customers, "505|Assoc|Carol King;Sales Team|" & deleted, "606|Assoc|Dan Lee|" & Projects}
+                For Each rule In rules
+                    Dim part As String() = rule.Split("|"c)
+                    SaveRule(env, part(0), part(1), part(2), part(3))
+                Next
                 Dim keywords As New CKeywordRowCollection
-                keywords.Initialize()
                 Dim contacts As New CAssocRowCollection
-                contacts.Initialize()
-                Assert.Equal("1|invoice, receipt|1|" & Projects, keywords.count & "|" & keywords(1).Keywords & "|" & keywords(1).FolderCount & "|" & keywords(1).FolderNames(1))
-                Assert.Equal("1|1|Bob Smith|Bob Smith|1|" & Customers, contacts.count & "|" & contacts(1).ContactCount & "|" & contacts(1).ContactNames(1) & "|" & contacts(1).ContactTags(1) & "|" & contacts(1).FolderCount & "|" & contacts(1).FolderNames(1))
-
-                ' Initialize again rebuilds the rows: one per key.
-                SaveRule(env, "202", "Keyword", "budget", Customers)
-                SaveRule(env, "404", "Assoc", "Sales Team", Projects)
-                keywords.Initialize()
-                contacts.Initialize()
-                Assert.Equal({101, 202}, {101, 202}.Where(Function(k) keywords.Find(k) IsNot Nothing))
-                Assert.Equal({303, 404}, {303, 404}.Where(Function(k) contacts.Find(k) IsNot Nothing))
-                Assert.Equal({2, 2}, {keywords.count, contacts.count})
+                For pass As Integer = 1 To 2
+                    ' Initialize again rebuilds the rows: one per key.
+                    keywords.Initialize()
+                    contacts.Initialize()
+                    Assert.Equal({3, 3}, {keywords.count, contacts.count})
+                    Assert.Equal(rules.Take(3), {101, 202, 303}.Select(Function(k) k & "|Keyword|" & keywords.Find(k).Keywords & "|" & CStr(keywords.Find(k).FolderNames(1))))
+                    Assert.Equal(rules.Skip(3), {404, 505, 606}.Select(Function(k) k & "|Assoc|" & String.Join(";", contacts.Find(k).ContactNames.Cast(Of String)()) & "|" & CStr(contacts.Find(k).FolderNames(1))))
+                Next
+                Assert.Equal({1, 2, 1}, {404, 505, 606}.Select(Function(k) contacts.Find(k).ContactCount))
                 Assert.Empty(watcher.Messages)
             End Sub)
     End Sub
@@ -443,7 +449,7 @@ Public Class OptionsPageTests
                 Assert.Equal(2, keywords.Rows.Count)
                 keywords.Rows(rowOf(keywords, "202") - 1).Selected = True
                 keywords.Rows(rowOf(keywords, "303") - 1).Selected = True
-                Menu(keywords, "&Delete")
+                Menu(keywords, "&Delete", rowOf(keywords, "303"))
                 Assert.Empty(GridRows(keywords))
 
                 Ctl(Of TabControl)(dialog, "vsFlexGridTab").SelectedIndex = 3
@@ -451,7 +457,7 @@ Public Class OptionsPageTests
                 contacts.SelectAll()
                 Menu(contacts, "&Delete")
                 Assert.Empty(GridRows(contacts))
-                Assert.DoesNotContain(GetAllSettings(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer").Cast(Of String)(), Function(s) s Like "[1-5]0[1-5]*")
+                Assert.DoesNotContain(Interaction.GetAllSettings(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer").Cast(Of String)(), Function(s) s Like "[1-5]0[1-5]*")
                 Assert.Empty(watcher.Messages)
             End Sub)
     End Sub

@@ -16,7 +16,9 @@ Public Class ProcessingTests
     Private Shared Sub Send(ByVal host As Host, ByVal subject As String, Optional ByVal body As String = "", Optional ByVal [to] As String = "Bob Smith <bob@example.com>",
                             Optional ByVal from As String = "", Optional ByVal cc As String = "", Optional ByVal onBehalfOf As String = "", Optional ByVal messageClass As String = "")
         Dim item As Object = host.App.CreateItem(Outlook.OlItemType.olMailItem)
-        item.Subject = subject : item.Body = body : item.To = [to] : item.From = from : item.CC = cc : item.SentOnBehalfOfName = onBehalfOf
+        item.Subject = subject : item.Body = body : item.To = [to] : item.From = from : item.CC = cc
+        ' Like the compose window, which has no on-behalf field: the header is left out, not empty.
+        If onBehalfOf <> "" Then item.SentOnBehalfOfName = onBehalfOf
         If messageClass <> "" Then item.MessageClass = messageClass
         item.Send()
         host.Engine.Poll()

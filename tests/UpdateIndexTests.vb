@@ -75,8 +75,12 @@ Public Class UpdateIndexTests
     Public Sub CancelDuringARunLeavesTheIndexUnwritten()
         RunInEnv(Sub(env, watcher)
             Dim index As String = MakeMailbox(env)
-            RunMainForm(watcher, Sub(form) form.BeginInvoke(New Action(Sub() form.cmdCancel.PerformClick())))
+            ' Cancelled while Inbox, which has subfolders, is worked on.
+            RunMainForm(watcher, Sub(form) AddHandler form.lblWorkingOn.TextChanged, Sub()
+                                                                                      If form.lblWorkingOn.Text.EndsWith("\Inbox") Then form.BeginInvoke(New Action(Sub() form.cmdCancel.PerformClick()))
+                                                                                  End Sub)
             Assert.False(IO.File.Exists(index))
+            Assert.Equal({"SentOrganizer.ProcessPrioritySet"}, watcher.Messages)
         End Sub)
     End Sub
 

@@ -513,7 +513,7 @@ ErrorHandler:
                         olChildFolders = olChildFolder2.GetAllChildFolders()
 
                         errNum = 23
-                        If olChildFolders.Count > 0 Then
+                        If olChildFolders.Count > 0 And m_keepGoing Then
                             ' This recursive call passes no delay, so only the folders of the
                             ' top-level call pause between rows. Example: 30 such folders at 100
                             ' ms add about 3 seconds per store.

@@ -719,6 +719,7 @@ CatchErr:
                 ' choosing.
                 If objFolder Is Nothing Then
                     WriteToLog("RunNow", "User cancelled during Choose Sent Items Folders operation")
+                    cmdRunNow.Text = "Run Now"
                 Else
                     objItems = objFolder.Items
                     iStep = 6

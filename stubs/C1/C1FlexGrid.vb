@@ -533,6 +533,8 @@ Namespace C1.Win.C1FlexGrid.Classic
                 If hit.Type = DataGridViewHitTestType.Cell AndAlso Not MyBase.Rows(hit.RowIndex).Cells(hit.ColumnIndex).Selected Then
                     [Select](hit.RowIndex + m_fixedRows, hit.ColumnIndex)
                 End If
+                ' Mono's DataGridView would select the clicked row alone, losing a multiple selection.
+                Return
             End If
             MyBase.OnMouseDown(e)
         End Sub

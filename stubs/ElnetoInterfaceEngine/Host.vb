@@ -42,7 +42,7 @@ Public Class Host
         Controls.AddRange({m_quit, m_options, m_newMail})
     End Sub
 
-    ''' <summary>Loads the add-ins of the program folder and starts the Sent Items Organizer.</summary>
+    ''' <summary>Loads the add-ins of the program folder and starts the add-in.</summary>
     Public Sub StartAddIn()
         SaveSetting("ElnetoSoftware", "ElnetoSoftware", "CurrentProfile", ProfileName)
         Dim folder As String = IO.Path.GetDirectoryName(GetType(Host).Assembly.Location)

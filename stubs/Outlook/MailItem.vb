@@ -28,9 +28,9 @@ Namespace Microsoft.Office.Interop.Outlook
         End Property
 
         Private Function Header(ByVal name As String) As String
-            Dim value As String = ""
-            m_headers.TryGetValue(name, value)
-            Return value
+            ' A field that is not set reads as "", as the mail client answers.
+            Dim value As String = Nothing
+            Return If(m_headers.TryGetValue(name, value), value, "")
         End Function
 
         Private Sub SetHeader(ByVal name As String, ByVal value As String)
