@@ -111,5 +111,15 @@ ErrorHandler:
 		GetRDOFolder = myRDOFolder
 		myRDOFolder = Nothing
 	End Function
+	
+	' Every node of a tree, each parent before its children, as one list: a loop over the
+	' folders of the whole tree and not only its store nodes.
+	Public Function AllNodes(ByVal nodes As System.Windows.Forms.TreeNodeCollection) As List(Of System.Windows.Forms.TreeNode)
+		AllNodes = New List(Of System.Windows.Forms.TreeNode)
+		For Each node As System.Windows.Forms.TreeNode In nodes
+			AllNodes.Add(node)
+			AllNodes.AddRange(Global_Renamed.AllNodes(node.Nodes))
+		Next
+	End Function
 End Module
 End Namespace
