@@ -84,6 +84,10 @@ Imports Outlook = Microsoft.Office.Interop.Outlook
         m_loggedOn = True
     End Sub
 
+    Public Sub Logoff()
+        m_loggedOn = False
+    End Sub
+
     Public ReadOnly Property LoggedOn() As Boolean
         Get
             Return m_loggedOn
