@@ -51,6 +51,14 @@ Public Class PickerTests
                 Assert.Equal({"Filed on send"}, env.Subjects(Jane & "\Archive"))
                 Assert.Empty(env.ItemsIn(Jane & "\Sent Items"))
                 Assert.Equal("1", GetSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftwareWord", "SendItNow", ""))
+
+                ' Without Word as the editor the handler sends the mail itself, and only once.
+                Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Office\16.0\Outlook\Options\Mail").SetValue("EditorPreference", 2)
+                SendAndFile(host, watcher, "Sent by the handler", Sub(picker)
+                                                                      picker.TreeView1.SelectedNode = Node(picker.TreeView1.Nodes, Jane, "Archive")
+                                                                      picker.cmdOK.PerformClick()
+                                                                  End Sub)
+                Assert.Equal({"Filed on send", "Sent by the handler"}, env.Subjects(Jane & "\Archive"))
                 Assert.Empty(watcher.Messages)
             End Sub)
     End Sub
@@ -71,9 +79,12 @@ Public Class PickerTests
                 Assert.Equal("", Outlook.MailItem.Load(sent).BillingInformation)
 
                 env.SetSetting("MoveWanted", "1")
-                SendAndFile(host, watcher, "Cancelled", Sub(picker) picker.cmdCancel.PerformClick())
+                ' Cancel leaves the mail unsent in its compose window.
+                Dim cancelled As ComposeForm = SendAndFile(host, watcher, "Cancelled", Sub(picker) picker.cmdCancel.PerformClick())
+                Assert.True(cancelled.Visible)
+                cancelled.Close()
                 SendAndFile(host, watcher, "Deleted", Sub(picker) picker.cmdDeleteTheEmail.PerformClick())
-                Assert.Equal({"Cancelled", "Copied later"}, env.Subjects(Jane & "\Sent Items"))
+                Assert.Equal({"Copied later"}, env.Subjects(Jane & "\Sent Items"))
                 Assert.Equal({"Deleted"}, env.Subjects(Jane & "\Deleted Items"))
                 Assert.Empty(watcher.Messages)
             End Sub)
@@ -87,6 +98,11 @@ Public Class PickerTests
                                          Dim picker = TryCast(f, frmChooseOutlookFolders4)
                                          If picker Is Nothing Then Return
                                          If choice = "" Then picker.cmdCancel.PerformClick() : Return
+                                         ' A mail sent while the picker is open leaves the picker's own mail to it.
+                                         If choice = "Archive" Then
+                                             Dim other As Object = host.App.CreateItem(Outlook.OlItemType.olMailItem)
+                                             other.Subject = "sent meanwhile" : other.Send() : host.Engine.Poll()
+                                         End If
                                          picker.TreeView1.SelectedNode = Node(picker.TreeView1.Nodes, Jane, choice)
                                          picker.cmdOK.PerformClick()
                                      End Sub
@@ -96,7 +112,7 @@ Public Class PickerTests
                     host.Engine.Poll()
                 Next
                 Assert.Equal({"to Archive"}, env.Subjects(Jane & "\Archive"))
-                Assert.Equal({"to nowhere", "to Sent Items"}, env.Subjects(Jane & "\Sent Items"))
+                Assert.Equal({"sent meanwhile", "to nowhere", "to Sent Items"}, env.Subjects(Jane & "\Sent Items"))
                 Assert.Empty(watcher.Messages)
             End Sub)
     End Sub
@@ -136,6 +152,8 @@ Public Class PickerTests
                 ' A double-click on a recent folder picks it.
                 SendAndFile(host, watcher, "recent", Sub(picker) GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(picker.txtMRUFolder2, {EventArgs.Empty}))
                 Assert.Equal({"recent"}, env.Subjects(Jane & "\Inbox\Projects"))
+                ' The last chosen folder, two levels down, was found in the tree.
+                Assert.DoesNotContain("node not found", IO.File.ReadAllText(env.AppData & "SentOrganizer.log"))
 
                 ' The mail client's own dialog instead, when wanted.
                 SaveSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "UseNativeOutlookPickFolders", "1")

@@ -114,9 +114,16 @@ Public Class ProcessingTests
                 Send(host, "cc counts", [to]:="Nobody <nobody@example.com>", cc:="Bob Smith <bob@example.com>")
                 env.SetSetting("IgnoreCC", "1")
                 Send(host, "cc ignored", [to]:="Nobody <nobody@example.com>", cc:="Bob Smith <bob@example.com>")
-                Assert.Equal({"by name", "by quoted name", "cc counts"}, env.Subjects("Sales Archive\Customers"))
+                ' The first recipient that files the mail ends the search (copies show a second filing).
+                env.SetSetting("K3AssocContactName1", "Carol")
+                env.SetSetting("K3AssocFolderCount", "1")
+                SetFolder(env, "K3AssocFolder", "1", Jane & "\Inbox\Budget")
+                env.SetSetting("MoveWanted", "0")
+                Send(host, "first contact only", [to]:="Bob Smith <bob@example.com>; Carol <carol@example.com>")
+                Assert.Equal({"by name", "by quoted name", "cc counts", "first contact only"}, env.Subjects("Sales Archive\Customers"))
                 Assert.Equal({"by address"}, env.Subjects(Jane & "\Inbox\Projects"))
-                Assert.Equal({"cc ignored"}, env.Subjects(Jane & "\Sent Items"))
+                Assert.Empty(env.Subjects(Jane & "\Inbox\Budget"))
+                Assert.Equal({"cc ignored", "first contact only"}, env.Subjects(Jane & "\Sent Items"))
                 Assert.Empty(watcher.Messages)
             End Sub)
     End Sub

@@ -25,6 +25,7 @@ Public Class TestEnv
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", IO.Path.Combine(Folder, "config"))
         Environment.SetEnvironmentVariable("OUTLOOK_MAILBOX", MailboxRoot)
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\VB and VBA Program Settings", False)
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Microsoft\Office", False)
         SaveSetting("ElnetoSoftware", "ElnetoSoftware", "CurrentProfile", ElnetoInterfaceEngine.Host.ProfileName)
     End Sub
 

@@ -53,8 +53,8 @@ Imports SentOrganizer.SentItemsOrganizerShared
     ''' call does not wait for the program, and its result is ignored.
     ''' </summary>
     Private Declare Function ShellExecute Lib "shell32.dll" _
-           Alias "ShellExecuteA" (ByVal hWnd As Integer, ByRef lpOperation As String,
-           ByRef lpFile As String, ByRef lpParameters As String, ByRef lpDirectory As String,
+           Alias "ShellExecuteA" (ByVal hWnd As Integer, ByVal lpOperation As String,
+           ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String,
            ByVal nShowCmd As Integer) As Integer
 
     Private Sub Class_Terminate_Renamed()
@@ -373,10 +373,12 @@ ProcError:
         myInspector = m_engine.olApp.ActiveInspector()
         myItem = myInspector.CurrentItem
 
-        ' Shows the picker and leaves the item in m_olItem for the FoldersChosen handler.
+        ' Shows the picker and leaves the item in m_olItem for the FoldersChosen handler, which
+        ' clears it once a folder is chosen. A cancelled choice leaves it set and the item unsent,
+        ' and an item the handler has sent already is not sent again.
         SendAndFileWithSearch(myItem)
 
-        myItem.Send()
+        If m_olItem Is Nothing And Not myItem.Sent Then myItem.Send()
         myItem = Nothing
         myInspector = Nothing
         Exit Function
@@ -1433,14 +1435,12 @@ ProcError:
     ''' Reads the whole file. On error it shows a message and returns Nothing.
     ''' </summary>
     Private Function LoadIndexFile(ByRef pathName As String) As String
-        Dim fileNumber As Short
 
         On Error GoTo ProcError
 
-        fileNumber = FreeFile()
-        FileOpen(fileNumber, pathName, OpenMode.Input)
-        LoadIndexFile = InputString(fileNumber, LOF(fileNumber))
-        FileClose(fileNumber)
+        ' Read whole in the encoding SaveIndexFile writes with; a byte count from LOF would
+        ' overrun the characters of a file with multibyte characters.
+        LoadIndexFile = IO.File.ReadAllText(pathName, System.Text.Encoding.Default)
 
         Exit Function
 

@@ -150,9 +150,9 @@ L0:
 		
 		LineNum = 4
 		OK = (m_frmChooseOutlookFolders4.ShowIt())
-		' The form is modeless, so nothing has been chosen yet. The selection arrives through
-		' FoldersChosen, and OK only reports whether ShowIt succeeded.
-		ioFoldersCollection = Nothing
+		' ShowIt returns once the choice is made; FoldersChosen has already reported it, and the
+		' caller gets the same list back.
+		ioFoldersCollection = m_frmChooseOutlookFolders4.folderList
 		
 		PickOutlookFolders4 = OK
 		
@@ -300,10 +300,13 @@ L0:
 					
 					result = False
 					iOFoldersCollection = New Collection
-					m_olItem = Nothing
-					' The item is held here because the modeless form reports its choice later.
-					' The FoldersChosen handler moves this item and then releases it.
-					m_olItem = olItem
+					' The item is held here because the form reports its choice through an event.
+					' The FoldersChosen handler moves this item and then releases it. While a
+					' prompt is open its own item is kept, and PickOutlookFolders4 refuses this one.
+					If Not m_userChoosingFolder Then
+						m_olItem = Nothing
+						m_olItem = olItem
+					End If
 					Dim toStr As String = olItem.To
 					Dim subjectStr As String = olItem.Subject
 					
@@ -391,6 +394,7 @@ L0:
 															rdoDefaultSharedFolder = myRDOSession3.GetDefaultFolder(Redemption.rdoDefaultFolders.olFolderSentMail)
 															If rdoDefaultSharedFolder Is Nothing Then
 																WriteToLog("ProcessOneSentItem", "Error: " & Err.Description)
+																myRDOSession3.Logoff()
 															End If
 														End If
 														myRDOSession3 = Nothing
@@ -1130,10 +1134,11 @@ L0:
 							End If
 						End If
 					Next i
-					If matchMail Then
-						curToRecip = Nothing
-						Exit For
-					End If
+				End If
+				' The first recipient whose name or address files the item ends the search.
+				If matchMail Then
+					curToRecip = Nothing
+					Exit For
 				End If
 			End If
 			curToRecip = Nothing
@@ -1296,7 +1301,7 @@ L0:
 		lineNum = 2
 		Err.Clear()
 		' When a direct move fails, the item is copied and then the original is deleted, so the
-		' item ends up in the target folder either way.
+		' item ends up in the target folder either way, or stays where it was if the copy fails.
 		myRDOMail.Move(myRDOFolder)
 		If Err.Number Then
 			YSUtil_MsgBox("Error occurred moving item.  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.RawMove")
@@ -1305,6 +1310,8 @@ L0:
 			' Perhaps another application has just received or generated this
 			' item and hasn't finished populating it.
 			myRDOMail.CopyTo(myRDOFolder)
+			' Without a copy the original stays where it is, and False is returned.
+			If Err.Number Then Exit Function
 			
 			' Remove the original...
 			lineNum = 4
@@ -1327,7 +1334,7 @@ L0:
 			End If
 		End If
 		
-		' True is returned even when the copy or delete reported an error.
+		' True is returned once the item is moved or copied, even when the delete reported an error.
 		RawMove = True
 		Exit Function
 

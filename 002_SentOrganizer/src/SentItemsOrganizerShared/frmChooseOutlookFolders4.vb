@@ -144,9 +144,12 @@ ErrHandler:
     ''' <summary>
     ''' Runs on OK when the Search tab is active. A recently used pick is checked to still open. A
     ''' search result becomes the single chosen folder and is pushed onto the recently used list.
+    ''' Returns False when the picked folder cannot be opened.
     ''' </summary>
-    Private Sub SimulateSelectedFolderOKClick()
+    Private Function SimulateSelectedFolderOKClick() As Boolean
         On Error GoTo ErrHandler
+
+        SimulateSelectedFolderOKClick = True
 
         Dim errMsg As String
         Dim myMruKey As String
@@ -164,7 +167,7 @@ ErrHandler:
         Dim digit As Integer
 
         If m_deleted Then
-            Exit Sub
+            Exit Function
         End If
 
         If m_pickedMRU Then
@@ -185,7 +188,8 @@ ErrHandler:
                 folder = Nothing
                 myRDOSession = Nothing
                 f = Nothing
-                Exit Sub
+                SimulateSelectedFolderOKClick = False
+                Exit Function
             End If
 
             folder = Nothing
@@ -194,7 +198,7 @@ ErrHandler:
         Else
             'The user picked a folder from the search results.
             If m_cancelled Then
-                Exit Sub
+                Exit Function
             End If
 
             ' SelectedItem is Nothing when nothing is selected, and Nothing compares equal to "",
@@ -235,7 +239,8 @@ ErrHandler:
                     YSUtil_MsgBox(errMsg, MsgBoxResult.Ok, "SentOrganizer.cmdSelectedFolderOK")
                     folder = Nothing
                     myRDOSession = Nothing
-                    Exit Sub
+                    SimulateSelectedFolderOKClick = False
+                    Exit Function
                 End If
 
                 folder = Nothing
@@ -288,18 +293,20 @@ ErrHandler:
                 End If
             End If
         End If
-        Exit Sub
+        Exit Function
 
 ErrHandler:
         errMsg = "Error occurred.  Reason: " & Err.Description
         YSUtil_MsgBox(errMsg, MsgBoxResult.Ok, "SentOrganizer.SimulateSelectedFolderOkClick")
+        SimulateSelectedFolderOKClick = False
 
-    End Sub
+    End Function
     Private Sub cmdOk_Click(ByVal eventSender As System.Object, ByVal EventArgs As System.EventArgs) Handles cmdOK.Click
         '   Purpose:    Handles the OK button clicking in this form.
 
+        ' A recently used or search pick that cannot be opened keeps the dialog open.
         If vsIndexTab1.SelectedIndex = 1 Then
-            SimulateSelectedFolderOKClick()
+            If Not SimulateSelectedFolderOKClick() Then Exit Sub
         End If
 
         m_cancelled = False
@@ -436,6 +443,7 @@ ErrHandler:
         Exit Sub
 
 ErrHandler:
+        Me.Cursor = System.Windows.Forms.Cursors.Default
         errMsg = "Error occurred at line " & lineNumber & ".  Reason: " & Err.Description
         YSUtil_MsgBox(errMsg, MsgBoxResult.Ok, "SentOrganizer.NewFolder")
 
@@ -745,6 +753,11 @@ ErrHandler:
         errMsg = "Error occurred at line " & iLineNumber & ".  Reason: " & Err.Description
         YSUtil_MsgBox(errMsg, MsgBoxResult.Ok, "frmChooseOutlookFolders4.ChooseOutlookFolders")
 
+        ' The dialog was not shown: subscribers receive Nothing, as when ShowDialog fails.
+        m_errorOccurred = True
+        keepGoing = False
+        m_folderList = Nothing
+        RaiseEvent FoldersChosen(m_folderList)
         ShowIt = keepGoing
 
     End Function
@@ -872,9 +885,9 @@ ErrHandler:
                             m_folderList.Add(f)
 
                         Else
-                            For i = 0 To TreeView1.Nodes.Count - 1
-                                node = TreeView1.Nodes(i)
-                                If node.IsSelected Then
+                            ' Every checked folder of the tree, not its placeholders.
+                            For Each node In AllNodes(TreeView1.Nodes)
+                                If node.Checked And node.Text <> m_expandingSubfoldersText Then
                                     f = New CFolder
                                     f.Name = node.Text
                                     pathInfo = node.FullPath
@@ -1226,6 +1239,7 @@ ErrHandler:
 
 ErrHandler:
         Me.Cursor = System.Windows.Forms.Cursors.Default
+        TreeView1.EndUpdate()
 
         msg = "Error occurred.  Reason: " & Err.Description
         YSUtil_MsgBox(msg, , "ChooseOutlookFolders.Expand")
@@ -1329,8 +1343,7 @@ ErrHandler:
         Exit Sub
     End Sub
     ''' <summary>
-    ''' Compares givenPath with the FullPath of each direct child of theNode. Deeper nodes are not
-    ''' visited, and the last matching child wins.
+    ''' Compares givenPath with the FullPath of each loaded node below theNode, at any depth.
     ''' </summary>
     Private Function FindRecursive(ByVal givenPath As String, ByVal theNode As TreeNode) As TreeNode
         Dim node As TreeNode
@@ -1339,6 +1352,8 @@ ErrHandler:
         For Each node In theNode.Nodes
             If node.FullPath = givenPath Then
                 retVal = node
+            ElseIf retVal Is Nothing Then
+                retVal = FindRecursive(givenPath, node)
             End If
         Next
 
@@ -2078,7 +2093,7 @@ ErrHandler:
                 searchTarget = Replace(searchTarget, "&", "&amp;", 1, , CompareMethod.Binary)
                 ' Matches anywhere in FullName, but the list shows FolderPath. Empty text removes
                 ' the filter and lists every row.
-                .Filter = ("FullName LIKE *" & (searchTarget & "*"))
+                .Filter = ("FullName LIKE '*" & (searchTarget & "*'"))
             Else
                 .Filter = ("")
             End If
