@@ -505,12 +505,12 @@ ErrorHandler:
                     If olFolder.FolderKind = Redemption.rdoFolderKind.fkGeneric Or _
                       olFolder.FolderKind = Redemption.rdoFolderKind.fkRoot Then
                         errNum = 21
-                        ' The same folder object is viewed as RDOFolder2 to reach
-                        ' GetAllChildFolders.
+                        ' The same folder object is viewed as RDOFolder2; only its direct
+                        ' subfolders are walked, as the recursion reaches the deeper ones.
                         olChildFolder2 = olFolder
 
                         errNum = 22
-                        olChildFolders = olChildFolder2.GetAllChildFolders()
+                        olChildFolders = olChildFolder2.Folders
 
                         errNum = 23
                         If olChildFolders.Count > 0 And m_keepGoing Then

@@ -77,11 +77,6 @@ Public Class RDOFolder2
     Friend Sub New(ByVal dir As String)
         MyBase.New(dir)
     End Sub
-
-    ''' <summary>The folders directly below this one; callers walk further down themselves.</summary>
-    Public Function GetAllChildFolders() As RDOFolders
-        Return New RDOFolders(m_dir)
-    End Function
 End Class
 
 Public Class RDOFolders
