@@ -217,6 +217,7 @@ ErrorHandler:
                 Exit For
             End If
         Next
+        rdoSession.Logoff()
 
         lngErrNum = 20
         If m_keepGoing Then
@@ -232,6 +233,7 @@ ErrorHandler:
             pathName = YSUtil_GetAppDataFolder(False) & "MyFolderList.xml"
 
             bOK = SaveIndexFile(pathName, strUpdatedBInvList)
+            If Not bOK Then GoTo ErrorHandler
 
             WriteToLog("Index was rebuilt successfully.", MsgBoxStyle.OkOnly, m_friendlyName)
 
@@ -290,6 +292,7 @@ ErrorHandler:
         End If
 
         Err.Clear()
+        If Not rdoSession Is Nothing Then If rdoSession.LoggedOn Then rdoSession.Logoff()
 
         If Not (m_frmUpdateIndex.InvokeRequired) Then
             m_frmUpdateIndex.CloseMe()
@@ -426,8 +429,8 @@ ErrorHandler:
                 If strName = m_publicFoldersName Then
                     If m_indexPublicFoldersWanted = 0 Then
                         olFolder = Nothing
-                        ' Leaves the loop, so no later sibling in this collection is processed.
-                        Exit For
+                        ' Skips only this entry; later siblings are still processed.
+                        Continue For
                     End If
                 End If
             End If
