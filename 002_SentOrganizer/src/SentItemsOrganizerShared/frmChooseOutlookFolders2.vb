@@ -33,7 +33,7 @@ Public Class frmChooseOutlookFolders2
     ' Local variables to Form:
     Private m_nameSpace As Outlook.NameSpace
     ''' <summary>
-    ''' The node last clicked in the tree. New Folder creates the subfolder under it.
+    ''' The node last selected in the tree. New Folder creates the subfolder under it.
     ''' </summary>
     Private m_node As TreeNode
     Private m_parent As TreeNode
@@ -323,7 +323,7 @@ L0:
         folder = Nothing
     End Function
 
-    Private Sub treeView1_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles TreeView1.Click
+    Private Sub TreeView1_AfterSelect(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles TreeView1.AfterSelect
         m_node = Nothing
         ' Remembered for New Folder, which creates the subfolder under this node.
         m_node = TreeView1.SelectedNode
@@ -368,9 +368,9 @@ L0:
         On Error GoTo L0
 
         ' Per-call flags are reset here. The tree and m_lastFolderChosen are not reset, because
-        ' the form instance is reused. ShowIt returns False on Cancel, on a failed Show, and when
-        ' the native picker is dismissed. It returns True otherwise, including Delete and MRU
-        ' picks.
+        ' the form instance is reused. ShowIt returns False on Cancel, on a failed Show, on an
+        ' error, and when the native picker is dismissed. It returns True otherwise, including
+        ' Delete and MRU picks.
         m_cancelled = False
         m_deleted = False
         m_pickedMRU = False
@@ -517,8 +517,7 @@ L0:
         ' Runs until a tree choice has been confirmed on this form instance.
         If m_lastFolderChosen = "" Then
             ' Always Mark Inbox
-            For i = 0 To Nodes.Count - 1
-                node = Nodes.Item(i)
+            For Each node In AllNodes(Nodes)
                 ' The match needs both the EntryID and the store id. The Inbox is always shown in
                 ' bold, but it is ticked only when the caller passed an empty folder list.
                 If node.Name = delinbox.EntryID And ExtractStoreId(CStr(node.Tag)) = delinbox.StoreID Then
@@ -541,7 +540,7 @@ L0:
                     Next iFolder
                 End If
                 node = Nothing
-            Next i
+            Next
         End If
 
         '   Check for last folder selected or created
@@ -631,18 +630,17 @@ L0:
                 '   Most Recently Used Folder Picked...
                 Exit Function
             Else
-                ' Retrieve the last Selected node (may be more than once)
+                ' Retrieve the selected node, or in multi-folder mode every checked node
                 If Not m_cancelled Then
                     ' The previous list is discarded only when a tree choice is confirmed. Cancel
                     ' keeps it.
                     m_folderList = Nothing
                     m_folderList = New Collection
-                    For i = 0 To TreeView1.Nodes.Count - 1
-                        node = TreeView1.Nodes.Item(i)
-                        If node.IsSelected Then
+                    For Each node In AllNodes(TreeView1.Nodes)
+                        If If(m_singleFolderOnly, node.IsSelected, node.Checked) Then
                             cfTemp = New CFolder
                             cfTemp.Name = node.Text
-                            level = node.FullPath
+                            If level = "" Then level = node.FullPath
                             cfTemp.EntryId = node.Name
                             cfTemp.StoreId = ExtractStoreId(CStr(node.Tag))
                             Call m_folderList.Add(cfTemp)
@@ -716,7 +714,7 @@ L0:
                             cfTemp = Nothing
                         End If
                         node = Nothing
-                    Next i
+                    Next
                     '
                     '   Add the last selected folder into the MRU a second time (for the MRU list first position)...and raise the rest up in the list....
                     '
@@ -759,9 +757,9 @@ L0:
                             SaveSetting(Section, m_section, "MRUEntryId" & CStr(iRegistry + 1), mruEntryId)
                             SaveSetting(Section, m_section, "MRUStoreId" & CStr(iRegistry + 1), mruStoreId)
                         Next iRegistry
-                        ' Slot 1 gets the tree path from FullPath together with the IDs of the
-                        ' first entry in m_folderList. That entry is the selected node itself,
-                        ' because subfolders are always appended after it.
+                        ' Slot 1 gets the tree path in level together with the IDs of the first
+                        ' entry in m_folderList. Both belong to the first chosen node, because
+                        ' subfolders are always appended after it.
                         cfTemp = m_folderList.Item(1)
                         SaveSetting(Section, m_section, "MRUFolder1", level)
                         SaveSetting(Section, m_section, "MRUEntryId1", cfTemp.EntryId)
@@ -783,6 +781,7 @@ L0:
 L0:
         System.Windows.Forms.Cursor.Current = Cursors.Default
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "SharedModules.ChooseOutlookFolders")
+        ShowIt = False
         Exit Function
 
     End Function
@@ -897,15 +896,14 @@ L0:
         NodeExists = False
         Dim i As Integer
         Dim node_Renamed As TreeNode
-        For i = 0 To TreeView1.Nodes.Count - 1
-            node_Renamed = TreeView1.Nodes.Item(i)
+        For Each node_Renamed In AllNodes(TreeView1.Nodes)
             If node_Renamed.Name = folderEntryId Then
                 NodeExists = True
                 node_Renamed = Nothing
                 Exit Function
             End If
             node_Renamed = Nothing
-        Next i
+        Next
         Exit Function
 L0:
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.NodeExists")
@@ -921,14 +919,13 @@ L0:
         '
         m_masterLevel = ExtractLevel(CStr(inNode.Tag)) + 2
         Dim cfTemp As Outlook.MAPIFolder
-        cfTemp = m_nameSpace.GetFolderFromID(inNode.Name)
+        cfTemp = GetOutlookFolder(inNode.Name, ExtractStoreId(CStr(inNode.Tag)))
         If (cfTemp.Folders.Count) > 0 Then
             Dim nodeTemp As TreeNode
-            nodeTemp = inNode.FirstNode
             For i = 1 To cfTemp.Folders.Count
-                GetFolderNames(cfTemp.Folders(i).Folders, nodeTemp)
+                nodeTemp = inNode.Nodes.Item(cfTemp.Folders(i).EntryID)
                 If nodeTemp IsNot Nothing Then
-                    nodeTemp = nodeTemp.NextNode
+                    GetFolderNames(cfTemp.Folders(i).Folders, nodeTemp)
                 End If
             Next
         End If

@@ -30,8 +30,8 @@ Public Class frmChooseOutlookFolders3
     'Outlook-Related...
     Private m_nameSpace As Microsoft.Office.Interop.Outlook.NameSpace
     ''' <summary>
-    ''' Folder node that New Folder creates under. It is set by a click or double-click on the tree,
-    ''' or by ShowIt when it falls back to the default inbox.
+    ''' Folder node that New Folder creates under. It is set by a selection or double-click in the
+    ''' tree, or by ShowIt when it falls back to the default inbox.
     ''' </summary>
     Private m_node As TreeNode
     Private m_parent As TreeNode
@@ -340,9 +340,9 @@ L0:
     End Sub
 
     ''' <summary>
-    ''' Records the node the user clicked so New Folder and OK know the target.
+    ''' Records the node the user selected so New Folder and OK know the target.
     ''' </summary>
-    Private Sub treeView1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TreeView1.Click
+    Private Sub TreeView1_AfterSelect(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TreeView1.AfterSelect
         m_node = Nothing
         m_node = TreeView1.SelectedNode
     End Sub
@@ -384,8 +384,8 @@ L0:
 
     ''' <summary>
     ''' Shows the dialog without making it modal, then pumps messages until a button or MRU box
-    ''' clears m_keepGoing. The result is in folderList. Returns False on Cancel or when the form
-    ''' cannot be shown, and True otherwise.
+    ''' clears m_keepGoing. The result is in folderList. Returns False on Cancel, on an error or
+    ''' when the form cannot be shown, and True otherwise.
     ''' </summary>
     Public Function ShowIt() As Boolean
         On Error GoTo L0
@@ -504,6 +504,7 @@ L0:
                 Call SaveSetting(YSUtil_GetAppTitle(), m_engineSection, "FlushOutlookFolderCacheSIO", CStr(False))
                 If bFlushCache Then
                     TreeView1.Nodes.Clear()
+                    m_defaultInboxNode = Nothing
                 End If
                 If TreeView1.ImageList Is Nothing Then
                     TreeView1.ImageList = ImageList1
@@ -610,17 +611,16 @@ L0:
                         'If just one single folder is checked...we need to deal with it in one way
                         'If multiple are checked...we need to deal with it in another way
                         curIndex = 36
-                        ' The list is rebuilt from the selected node. folderPath keeps that node's
-                        ' FullPath for the MRU update below.
+                        ' The list is rebuilt from the selected node, or in multi-folder mode the
+                        ' checked keyed nodes. folderPath keeps the first one's FullPath for the MRU.
                         m_folderList = Nothing
                         m_folderList = New Collection
-                        For rc = 0 To TreeView1.Nodes.Count - 1
-                            thisNode = TreeView1.Nodes.Item(rc)
-                            If thisNode.IsSelected Then
+                        For Each thisNode In AllNodes(TreeView1.Nodes)
+                            If If(m_singleFolderOnly, thisNode.IsSelected, thisNode.Checked And thisNode.Name <> "") Then
                                 f = New CFolder
                                 f.Name = thisNode.Text
 
-                                folderPath = thisNode.FullPath
+                                If folderPath = "" Then folderPath = thisNode.FullPath
                                 f.EntryId = thisNode.Name
                                 f.StoreId = CStr(thisNode.Tag)
                                 m_folderList.Add(f)
@@ -704,8 +704,8 @@ L0:
                                 Call SaveSetting(appTitle, m_section, "MRUStoreId" & CStr(j + 1), folderStoreId)
                             Next j
                             ' Slot 1 takes its path from folderPath and its IDs from the first
-                            ' list entry. All three values for a slot must always be written
-                            ' together.
+                            ' list entry, both the first chosen node. All three values for a
+                            ' slot must always be written together.
                             f = m_folderList.Item(1)
                             Call SaveSetting(appTitle, m_section, "MRUFolder1", folderPath)
                             Call SaveSetting(appTitle, m_section, "MRUEntryId1", f.EntryId)
@@ -725,6 +725,7 @@ L0:
 L0:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Call YSUtil_MsgBox("Error occurred at line " & CStr(curIndex) & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "frmChooseOutlookFolders3.ChooseOutlookFolders")
+        ShowIt = False
 
     End Function
     ''' <summary>
@@ -775,7 +776,7 @@ L0:
             dummyNode = parent_Renamed.FirstNode
             ' A placeholder is only ever the first child, because it is added before any real
             ' children.
-            If dummyNode.Text = m_expandingSubfoldersText Then
+            If dummyNode IsNot Nothing AndAlso dummyNode.Text = m_expandingSubfoldersText Then
                 myExpandingNode = dummyNode
             End If
             dummyNode = Nothing
@@ -911,8 +912,7 @@ L0:
         End If
 
         ans = False
-        For i = 0 To TreeView1.Nodes.Count - 1
-            node = TreeView1.Nodes.Item(i)
+        For Each node In AllNodes(TreeView1.Nodes)
             If node.Name = folderEntryId Then
                 ans = True
                 node = Nothing
@@ -1145,9 +1145,9 @@ L0:
                     foundThisOne = True
                     item = childNode
                 Else
-                    ' Subfolders are read from the store only when the node has no child nodes at
-                    ' all.
-                    If childNode.GetNodeCount(False) = 0 Then
+                    ' Subfolders are read from the store only when the node has no child nodes or
+                    ' only the placeholder.
+                    If childNode.GetNodeCount(False) = 0 OrElse childNode.FirstNode.Text = m_expandingSubfoldersText Then
                         observedParentFolder = GetFolder(childNode.Name, CStr(childNode.Tag))
                         If Not observedParentFolder Is Nothing Then
                             If observedParentFolder.Folders.Count > 0 Then
