@@ -89,6 +89,8 @@ Public Class OptionsPageTests
                                  f.BeginInvoke(New Action(Sub() steps(f)))
                              ElseIf TypeOf f Is Outlook.FolderPickerDialog Then
                                  Pick(f, pickPath)
+                             ElseIf TypeOf f Is Redemption.AddressBookDialog Then
+                                 DirectCast(f, Redemption.AddressBookDialog).CancelButtonControl.PerformClick()
                              End If
                          End Sub
     End Sub
@@ -103,7 +105,7 @@ Public Class OptionsPageTests
 
     ''' <summary>Saves a keyword rule or a contact rule as the page's dialogs save it.</summary>
     Private Shared Sub SaveRule(ByVal env As TestEnv, ByVal key As String, ByVal kind As String, ByVal text As String, ByVal folder As String)
-        ' In the order the dialogs write them: the folder when it is picked, then the text on OK.
+        ' In the order the dialogs write them on OK: the folder, then the text.
         env.SetSetting(key & kind & "FolderCount", "1")
         env.SetSetting(key & kind & "FolderName1", folder)
         env.SetSetting(key & kind & "FolderEntryId1", env.FolderId(folder))
@@ -192,10 +194,17 @@ Public Class OptionsPageTests
                 Menu(keywords, "&Add")
                 Assert.Equal(2, watcher.Messages.Count)
                 Dim key As String = keywords.Rows(0).Cells(0).Value.ToString()
+                Assert.Equal(key, keywords.Rows(0).Tag)
                 Assert.Equal({key & "|invoice, receipt|" & Projects}, GridRows(keywords))
                 Assert.Equal("invoice, receipt", env.Setting(key & "Keywords"))
                 Assert.Equal(env.FolderId(Projects), env.Setting(key & "KeywordFolderEntryId1"))
 
+                ' Cancel after picking another folder keeps the rule's folder.
+                OnDialog(watcher, "frmKeyword", Sub(f)
+                                                    Click(f, "ChooseFolderButton")
+                                                    Click(f, "cmdCancel")
+                                                End Sub, Customers)
+                Menu(keywords, "&Edit", 1)
                 OnDialog(watcher, "frmKeyword", Sub(f)
                                                     Ctl(Of TextBox)(f, "KeywordNames").Text = "invoice, budget"
                                                     Click(f, "cmdOk")
@@ -225,6 +234,7 @@ Public Class OptionsPageTests
                 OnDialog(watcher, "frmAssociateContact", Sub(f)
                                                              Click(f, "cmdOk")
                                                              Ctl(Of TextBox)(f, "ContactName").Text = "Bob Smith; Carol King"
+                                                             Click(f, "ContactButton")
                                                              Click(f, "cmdOk")
                                                              Click(f, "ChooseFolderButton")
                                                              Click(f, "cmdOk")
@@ -234,16 +244,19 @@ Public Class OptionsPageTests
                 Dim typedKey As String = contacts.Rows(0).Cells(0).Value.ToString()
                 Assert.Equal({typedKey & "|Bob Smith; Carol King|" & Customers}, GridRows(contacts))
 
+                Dim picks As Integer = 0
                 watcher.OnForm = Sub(f)
                                      If f.Name = "frmAssociateContact" Then
                                          f.BeginInvoke(New Action(Sub()
+                                                                      Click(f, "ContactButton")
                                                                       Click(f, "ContactButton")
                                                                       Click(f, "ChooseFolderButton")
                                                                       Click(f, "cmdOk")
                                                                   End Sub))
                                      ElseIf TypeOf f Is Redemption.AddressBookDialog Then
                                          Dim book As Redemption.AddressBookDialog = DirectCast(f, Redemption.AddressBookDialog)
-                                         book.Entries.SetItemChecked(book.Entries.Items.IndexOf("Sales Team <sales@example.com>"), True)
+                                         picks += 1
+                                         book.Entries.SetItemChecked(book.Entries.Items.IndexOf(If(picks = 1, "Sales Team <sales@example.com>", "Bob Smith <bob@example.com>")), True)
                                          book.OkButton.PerformClick()
                                      ElseIf TypeOf f Is Outlook.FolderPickerDialog Then
                                          Pick(f, Projects)
@@ -251,8 +264,15 @@ Public Class OptionsPageTests
                                  End Sub
                 Menu(contacts, "&Add")
                 Dim bookKey As String = contacts.Rows(1).Cells(0).Value.ToString()
-                Assert.Equal(bookKey & "|Sales Team|" & Projects, GridRows(contacts)(1))
-                Assert.Equal({"1", "Sales Team", "sales@example.com"}, {"AssocContactCount", "AssocContactName1", "AssocContactTag1"}.Select(Function(s) env.Setting(bookKey & s)))
+                Assert.Equal(bookKey & "|Sales Team; Bob Smith|" & Projects, GridRows(contacts)(1))
+                Assert.Equal({typedKey, bookKey}, contacts.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Tag)))
+                Assert.Equal({"2", "Bob Smith", "bob@example.com", "Sales Team", "sales@example.com"},
+                             {"AssocContactCount", "AssocContactName1", "AssocContactTag1", "AssocContactName2", "AssocContactTag2"}.Select(Function(s) env.Setting(bookKey & s)))
+                OnDialog(watcher, "frmAssociateContact", Sub(f)
+                                                             Click(f, "ChooseFolderButton")
+                                                             Click(f, "cmdCancel")
+                                                         End Sub, Customers)
+                Menu(contacts, "&Edit", 2)
 
                 ' J8d: the add-in files sent mail by both rules.
                 Ctl(Of ComboBox)(dialog, "cboOrder1").SelectedIndex = 3
@@ -346,6 +366,7 @@ Public Class OptionsPageTests
                 dialog.ApplyButton.PerformClick()
                 Click(dialog, "cmdRunNow")
                 Assert.Equal("Run Now", Ctl(Of Button)(dialog, "cmdRunNow").Text)
+                Assert.Same(Cursors.Default, Cursor.Current)
                 Click(dialog, "cmdRunNow")
                 Assert.Equal(2, pickerShown)
                 Assert.Equal("Done.  Moved 2 items.", status.Text)
@@ -430,6 +451,11 @@ Public Class OptionsPageTests
                     Assert.Equal(rules.Skip(3), {404, 505, 606}.Select(Function(k) k & "|Assoc|" & String.Join(";", contacts.Find(k).ContactNames.Cast(Of String)()) & "|" & CStr(contacts.Find(k).FolderNames(1))))
                 Next
                 Assert.Equal({1, 2, 1}, {404, 505, 606}.Select(Function(k) contacts.Find(k).ContactCount))
+                ' Before the first run has written any setting, the section is missing: no rows.
+                DeleteSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "SentOrganizer")
+                keywords.Initialize()
+                contacts.Initialize()
+                Assert.Equal({0, 0}, {keywords.count, contacts.count})
                 Assert.Empty(watcher.Messages)
             End Sub)
     End Sub

@@ -79,6 +79,7 @@ Imports ElnetoShared
 		folderNames = New Collection
 		folderStoreIds = New Collection
 		tmpRange = GetAllSettings(CYSUtil.YSUtil_GetAppTitle, "SentOrganizer")
+		If tmpRange Is Nothing Then tmpRange = New Object(-1, 1) {}
 		' Setting names are read as a number followed by the field, for example "3AssocFolderName"
 		' gives row key 3. Entries for one key must come together: the working collections are
 		' only renewed when a new key starts, so a row found again gets whatever is being filled.
@@ -194,6 +195,7 @@ Imports ElnetoShared
 		folderNames = Nothing
 		'UPGRADE_NOTE: Object folderStoreIds may not be destroyed until it is garbage collected.
 		folderStoreIds = Nothing
+		Load = True
 		Exit Function
 		
 Err_Renamed: 

@@ -74,6 +74,7 @@ Imports ElnetoShared
 		folderNames = New Collection
 		folderStoreIds = New Collection
 		tmpRange = GetAllSettings(CYSUtil.YSUtil_GetAppTitle, "SentOrganizer")
+		If tmpRange Is Nothing Then tmpRange = New Object(-1, 1) {}
 		numberOfRows = 4
 		numberOfRows = 6
 		For i = 0 To UBound(tmpRange)
@@ -112,7 +113,7 @@ Imports ElnetoShared
 				End If
 				
 				numberOfRows = 20
-				RowKey = InStr(parse1, "Keywords")
+				RowKey = InStr(CStr(tmpRange(i, 0)), "Keywords")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))
 					' Keywords and folderCount are not reset for a new row, so a row without its
@@ -174,6 +175,7 @@ nextLine:
 		folderNames = Nothing
 		'UPGRADE_NOTE: Object folderStoreIds may not be destroyed until it is garbage collected.
 		folderStoreIds = Nothing
+		Load = True
 		Exit Function
 		
 Err_Renamed: 

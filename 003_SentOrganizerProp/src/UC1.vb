@@ -719,6 +719,7 @@ CatchErr:
                 ' choosing.
                 If objFolder Is Nothing Then
                     WriteToLog("RunNow", "User cancelled during Choose Sent Items Folders operation")
+                    Cursor.Current = System.Windows.Forms.Cursors.Default
                     cmdRunNow.Text = "Run Now"
                 Else
                     objItems = objFolder.Items
@@ -859,8 +860,8 @@ CatchErr:
 
         Dlg = New frmKeyword
         If Dlg.ShowMe(grdKeywords.Row, "ADD", KeyValue, Keyword, Folder) = True Then
-            grdKeywords.RowData(Index - 1) = KeyValue
             grdKeywords.AddItem(KeyValue & vbTab & Folder & vbTab & Keyword)
+            grdKeywords.RowData(Index) = KeyValue
         End If
         Exit Sub
 CatchErr:
@@ -880,8 +881,8 @@ CatchErr:
         Index = grdContacts.Rows
         Dlg = New frmAssociateContact
         If Dlg.ShowMe(grdContacts.Row, "ADD", Key, Folders, Contact) Then
-            grdContacts.RowData(Index - 1) = Key
             grdContacts.AddItem(Key & vbTab & Contact & vbTab & Folders)
+            grdContacts.RowData(Index) = Key
         End If
         Exit Sub
 CatchErr:

@@ -31,6 +31,8 @@ Friend Class frmAssociateContact
     Private m_key As String
     Private m_Folders As String
     Private m_Contacts As String
+    Private m_entryId As String
+    Private m_storeId As String
     Private m_returnVal As Boolean
     Private m_ChooseContactClicked As Boolean
 
@@ -185,16 +187,11 @@ HandleError:
             txtFolderList.Text = ""
 
             ' Only one folder is kept: the count and the row are always 1, so a new pick
-            ' overwrites the last one. Settings are written at once, and Cancel does not undo
-            ' them.
-            SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", m_key & m_RowPrefFolderCount, "" & 1)
+            ' overwrites the last one. OK saves it, and Cancel leaves the stored folder as it was.
             pfolder = FolderPath(olFolder)
             m_Folders = pfolder
-            SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefFolderName) & CStr(row2Add), pfolder)
-            eid = olFolder.EntryID
-            SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefFolderEntryId) & CStr(row2Add), eid)
-            sid = olFolder.StoreID
-            SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefFolderStoreId) & CStr(row2Add), sid)
+            m_entryId = olFolder.EntryID
+            m_storeId = olFolder.StoreID
 
             txtFolderList.Text = pfolder
 
@@ -237,6 +234,13 @@ HandleError:
                 Call MsgBox("Please choose at least one folder.")
                 Exit Sub
             End If
+        End If
+
+        If m_entryId <> "" Then
+            SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", m_key & m_RowPrefFolderCount, "" & 1)
+            SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefFolderName) & CStr(1), m_Folders)
+            SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefFolderEntryId) & CStr(1), m_entryId)
+            SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefFolderStoreId) & CStr(1), m_storeId)
         End If
 
         WriteToLog("cmdOK", "m_chooseContactClicked: " & CStr(m_ChooseContactClicked))
@@ -292,18 +296,21 @@ HandleError:
         Dim test As Boolean
         Dim olContact As Redemption.SafeRecipient
 		Dim olContacts As Redemption.SafeRecipients
+		Dim storedTags As New Collection
 		contact1 = ""
 		contact2 = ""
 		aName = Nothing
 		test = False
-		' Set before the picker opens, so even a cancelled pick stops OK from saving the typed
-		' names again.
-		m_ChooseContactClicked = True
 		
 		If ContactName.Text <> "" Then
 			
 			aName = Parse(ContactName.Text, ";")
 			test = True
+			' The stored tags by name, so that names picked before keep their addresses.
+			For j = 1 To Val(GetSetting(YSUtil_GetAppTitle(), "SentOrganizer", m_key & "AssocContactCount", "0"))
+				existingName = GetSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefContactName) & CStr(j), "")
+				If Not storedTags.Contains(existingName) Then storedTags.Add(GetSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefContactTag) & CStr(j), existingName), existingName)
+			Next j
         End If
 
         Dim contactPicker As Redemption.MAPIUtils
@@ -313,6 +320,9 @@ HandleError:
         olContacts = contactPicker.AddressBook(, "Select addresses to associate", , , 1, "Add")
 
         If Not olContacts Is Nothing Then
+            ' Set only when the picker returns, so after a cancelled pick OK saves the typed
+            ' names.
+            m_ChooseContactClicked = True
 
             If olContacts.Count > 0 Then
                 contact1 = ContactName.Text
@@ -373,7 +383,7 @@ HandleError:
                     ' existing, rows 1-2 hold picks, rows 3-5 hold the existing names, and the
                     ' count is 5.
                     SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefContactName) & CStr(j + (i - 1)), existingName)
-                    SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefContactTag) & CStr(j + (i - 1)), existingName)
+                    SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", (m_key & m_RowPrefContactTag) & CStr(j + (i - 1)), IIf(storedTags.Contains(existingName), storedTags(existingName), existingName))
                 Next j
 
 

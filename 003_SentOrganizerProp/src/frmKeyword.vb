@@ -27,6 +27,8 @@ Friend Class frmKeyword
     Dim m_key As String
     Dim m_Folders As String
     Dim m_keywords As String
+    Dim m_entryId As String
+    Dim m_storeId As String
     ''' <summary>
     ''' Stays False unless Ok is pressed, so closing the window any other way reports no change.
     ''' </summary>
@@ -183,23 +185,16 @@ NameError:
         If Not folderPicker Is Nothing Then
             currentFolderCount = 1
 
-            ' Only one folder is kept: the list is cleared and the count is always saved as 1.
+            ' Only one folder is kept: the list is cleared and Ok saves the count as 1.
             lstFolderNames.Items.Clear()
 
-            ' Settings are written as soon as a folder is picked, before Ok; Cancel does not undo
-            ' them.
-            Call SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", m_key & m_RowPrefFolderCount, 1)
-
+            ' The folder is saved by Ok, so Cancel leaves the stored folder as it was.
             currentName = FolderPath(folderPicker)
             m_Folders = currentName
 
-            Call SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", m_key & m_RowPrefFolderName & currentFolderCount, currentName)
+            m_entryId = folderPicker.EntryID
 
-            currentEntryId = folderPicker.EntryID
-            Call SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", m_key & m_RowPrefFolderEntryId & currentFolderCount, currentEntryId)
-
-            currentStoreId = folderPicker.StoreID
-            Call SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", m_key & m_RowPrefFolderStoreId & currentFolderCount, currentStoreId)
+            m_storeId = folderPicker.StoreID
 
             lstFolderNames.Items.Add(currentName)
 
@@ -240,6 +235,12 @@ NameError:
 
         End If
 
+        If m_entryId <> "" Then
+            Call SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", m_key & m_RowPrefFolderCount, 1)
+            Call SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", m_key & m_RowPrefFolderName & 1, m_Folders)
+            Call SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", m_key & m_RowPrefFolderEntryId & 1, m_entryId)
+            Call SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", m_key & m_RowPrefFolderStoreId & 1, m_storeId)
+        End If
         SaveSetting(YSUtil_GetAppTitle(), "SentOrganizer", m_key & "Keywords", KeywordNames.Text)
 
         m_keywords = KeywordNames.Text
