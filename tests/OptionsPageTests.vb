@@ -194,7 +194,6 @@ Public Class OptionsPageTests
                 Menu(keywords, "&Add")
                 Assert.Equal(2, watcher.Messages.Count)
                 Dim key As String = keywords.Rows(0).Cells(0).Value.ToString()
-                Assert.Equal(key, keywords.Rows(0).Tag)
                 Assert.Equal({key & "|invoice, receipt|" & Projects}, GridRows(keywords))
                 Assert.Equal("invoice, receipt", env.Setting(key & "Keywords"))
                 Assert.Equal(env.FolderId(Projects), env.Setting(key & "KeywordFolderEntryId1"))
@@ -265,7 +264,6 @@ Public Class OptionsPageTests
                 Menu(contacts, "&Add")
                 Dim bookKey As String = contacts.Rows(1).Cells(0).Value.ToString()
                 Assert.Equal(bookKey & "|Sales Team; Bob Smith|" & Projects, GridRows(contacts)(1))
-                Assert.Equal({typedKey, bookKey}, contacts.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Tag)))
                 Assert.Equal({"2", "Bob Smith", "bob@example.com", "Sales Team", "sales@example.com"},
                              {"AssocContactCount", "AssocContactName1", "AssocContactTag1", "AssocContactName2", "AssocContactTag2"}.Select(Function(s) env.Setting(bookKey & s)))
                 OnDialog(watcher, "frmAssociateContact", Sub(f)

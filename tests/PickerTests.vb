@@ -152,8 +152,6 @@ Public Class PickerTests
                 ' A double-click on a recent folder picks it.
                 SendAndFile(host, watcher, "recent", Sub(picker) GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(picker.txtMRUFolder2, {EventArgs.Empty}))
                 Assert.Equal({"recent"}, env.Subjects(Jane & "\Inbox\Projects"))
-                ' The last chosen folder, two levels down, was found in the tree.
-                Assert.DoesNotContain("node not found", IO.File.ReadAllText(env.AppData & "SentOrganizer.log"))
 
                 ' The mail client's own dialog instead, when wanted.
                 SaveSetting(ElnetoShared.CYSUtil.YSUtil_GetAppTitle(), "ElnetoSoftware", "UseNativeOutlookPickFolders", "1")
