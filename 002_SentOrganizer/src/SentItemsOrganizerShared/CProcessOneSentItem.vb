@@ -794,7 +794,7 @@ L0:
 			' "Proj1", and the folders come from "Proj1KeywordFolderCount" and its numbered
 			' entries.
 			curStr = oneRegSection(i, 0) & " = " & oneRegSection(i, 1) & vbCrLf
-			uboundKey = InStr(curStr, "Keywords")
+			uboundKey = InStr(oneRegSection(i, 0), "Keywords")
 			If uboundKey > 0 Then
 				keywordKey = Left(curStr, uboundKey - 1)
 				fromAccount = oneRegSection(i, 1)
