@@ -171,8 +171,6 @@ HandleError:
         Dim olNs As Outlook.NameSpace
         Dim olFolder As Outlook.MAPIFolder
         Dim olApp As Outlook.Application
-        Dim eid As String
-        Dim sid As String
 
         ' attempt to create Outlook MAPI object.
         olApp = m_host.OutlookApplication
@@ -183,7 +181,6 @@ HandleError:
         ' set selected folder information in application object
         ' for current job.
         If Not olFolder Is Nothing Then
-            Dim row2Add As Integer = 1
             txtFolderList.Text = ""
 
             ' Only one folder is kept: the count and the row are always 1, so a new pick

@@ -168,10 +168,7 @@ NameError:
     Private Sub ChooseFolderButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ChooseFolderButton.Click
 
         Dim tmpFolderCount As Short
-        Dim currentEntryId As String
         Dim currentName As String
-        Dim currentStoreId As String
-        Dim currentFolderCount As Integer
 
         tmpFolderCount = lstFolderNames.Items.Count
 
@@ -183,8 +180,6 @@ NameError:
         folderPicker = olNamespace.PickFolder
 
         If Not folderPicker Is Nothing Then
-            currentFolderCount = 1
-
             ' Only one folder is kept: the list is cleared and Ok saves the count as 1.
             lstFolderNames.Items.Clear()
 

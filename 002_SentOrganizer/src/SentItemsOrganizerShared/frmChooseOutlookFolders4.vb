@@ -1349,11 +1349,9 @@ ErrHandler:
         Dim node As TreeNode
         Dim retVal As TreeNode = Nothing
 
-        For Each node In theNode.Nodes
+        For Each node In AllNodes(theNode.Nodes)
             If node.FullPath = givenPath Then
                 retVal = node
-            ElseIf retVal Is Nothing Then
-                retVal = FindRecursive(givenPath, node)
             End If
         Next
 
