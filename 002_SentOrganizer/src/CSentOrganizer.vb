@@ -162,7 +162,7 @@ ProcError:
 
             'Release module level reference to Outlook stuff
             m_sentItemHandler = Nothing
-            Global_Renamed.m_queuedItems = Nothing
+            Globals.m_queuedItems = Nothing
             ' Once released, each form is created again by its send routine on next use.
             If Not (m_frmChooseOutlookFolders2 Is Nothing) Then
                 m_frmChooseOutlookFolders2.Terminate()
@@ -268,9 +268,9 @@ ProcError:
             SentItemsFolder = olNameSpace.GetDefaultFolder(Outlook.OlDefaultFolders.olFolderSentMail)
 
             ' The ids are compared in YSItemEvent and the name in ProcessSentItem.
-            Global_Renamed.m_sentItemsFolderEntryId = SentItemsFolder.EntryID
-            Global_Renamed.m_sentItemsFolderStoreId = SentItemsFolder.StoreID
-            Global_Renamed.m_sentItemsFolderName = SentItemsFolder.Name
+            Globals.m_sentItemsFolderEntryId = SentItemsFolder.EntryID
+            Globals.m_sentItemsFolderStoreId = SentItemsFolder.StoreID
+            Globals.m_sentItemsFolderName = SentItemsFolder.Name
 
             itemEventId = m_engine.YSSubscribeToItemEvent(Me, ElnetoInterfaceEngine.EventSelectors.EventSelectorType.ePollingCreation, SentItemsFolder.EntryID, SentItemsFolder.StoreID)
 
@@ -280,7 +280,7 @@ ProcError:
             olApp = Nothing
 
             ' Items queued before this explorer opened are dropped.
-            Global_Renamed.m_queuedItems = New Collection
+            Globals.m_queuedItems = New Collection
 
             m_userName = GetLoginName()
 
@@ -460,8 +460,8 @@ ProcError:
         ' Only polled creation events for the Sent Items folder cached in YSExplorerOpen are
         ' handled. Cancel is always returned False.
         If eventSelector = ElnetoInterfaceEngine.EventSelectors.EventSelectorType.ePollingCreation AndAlso _
-           (folderEntryId = Global_Renamed.m_sentItemsFolderEntryId And _
-           folderStoreId = Global_Renamed.m_sentItemsFolderStoreId) Then
+           (folderEntryId = Globals.m_sentItemsFolderEntryId And _
+           folderStoreId = Globals.m_sentItemsFolderStoreId) Then
 
             Dim IFollowedInstructionsWanted As Boolean
             Dim processIt As Boolean
@@ -881,7 +881,7 @@ ProcError:
                 ' The folder is compared by name only, so a folder elsewhere with the same name as
                 ' Sent Items also counts. Because this check runs after the skip above, it turns
                 ' processing back on.
-                If olItem.SaveSentMessageFolder.name = Global_Renamed.m_sentItemsFolderName Then
+                If olItem.SaveSentMessageFolder.name = Globals.m_sentItemsFolderName Then
                     processWanted = True
                 End If
             End If
@@ -911,7 +911,7 @@ ProcError:
         End If
 
 
-        WriteToLog("ProcessSentItem", "SaveSentMessageFolderName: " & Global_Renamed.m_sentItemsFolderName)
+        WriteToLog("ProcessSentItem", "SaveSentMessageFolderName: " & Globals.m_sentItemsFolderName)
 
         If processWanted Then
             myReason = 32
@@ -1136,7 +1136,7 @@ ProcError:
 
 
         myReason = 2
-        myRDOFolder = Global_Renamed.GetRDOFolder(myRDOSession, EntryId, StoreId)
+        myRDOFolder = Globals.GetRDOFolder(myRDOSession, EntryId, StoreId)
 
         myReason = 4
         WriteToLog("RefreshFolders", "Entering for folder kind " & myRDOFolder.FolderKind & "; " & "addIt: " & addIt)

@@ -658,7 +658,7 @@ CatchErr:
         ' Nothing means the picker was cancelled, and the stored folder stays as it was.
         If Not olFolder Is Nothing Then
             txtSaveToFolder.Text = ""
-            txtSaveToFolder.Text = Global_Renamed.GetFullOutlookPath(olApplication.Version, olFolder)
+            txtSaveToFolder.Text = Globals.GetFullOutlookPath(olApplication.Version, olFolder)
             ' EntryID and StoreID together locate the folder for Apply. The path in the text box
             ' is only for display.
             m_entryId = olFolder.EntryID

@@ -282,7 +282,7 @@ L0:
         Else
             mySession.MAPIOBJECT = m_nameSpace.MAPIOBJECT
         End If
-        myParentFolder = Global_Renamed.GetRDOFolder(mySession, myBaseFolder.EntryId, myBaseFolder.StoreId)
+        myParentFolder = Globals.GetRDOFolder(mySession, myBaseFolder.EntryId, myBaseFolder.StoreId)
 
         If Not myParentFolder Is Nothing Then     'Folder found
             myNewFolderForm = New frmNewOutlookFolder2

@@ -180,7 +180,7 @@ ErrHandler:
 
             thisEntryId = f.EntryId
             thisStoreId = f.StoreId
-            folder = Global_Renamed.GetRDOFolder(myRDOSession, thisEntryId, thisStoreId)
+            folder = Globals.GetRDOFolder(myRDOSession, thisEntryId, thisStoreId)
             If folder Is Nothing Then
                 MsgBox("Folder permission not granted or folder not found.  Please select another folder or choose Cancel and manually file this email.", MsgBoxStyle.OkOnly, "Sent Items Organizer")
                 errMsg = "Error occurred.  Could not retrieve folder from MRU List: '" & f.Name & "'"
@@ -380,7 +380,7 @@ ErrHandler:
         lineNumber = 4
         myRDOSession = CreateObject("SSOutlook.SSRDOSession")
         myRDOSession.MAPIOBJECT = m_nameSpace.MAPIOBJECT
-        folder = Global_Renamed.GetRDOFolder(myRDOSession, f.EntryId, f.StoreId)
+        folder = Globals.GetRDOFolder(myRDOSession, f.EntryId, f.StoreId)
         If folder Is Nothing Then
             Exit Sub
         End If

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports ElnetoShared
 Namespace SentItemsOrganizerShared
-Public Module Global_Renamed
+Public Module Globals
 	Public Const m_section As String = "SentOrganizer"
 	Public Const m_friendlyName As String = "Sent Items Organizer"
 	
@@ -118,7 +118,7 @@ ErrorHandler:
 		AllNodes = New List(Of System.Windows.Forms.TreeNode)
 		For Each node As System.Windows.Forms.TreeNode In nodes
 			AllNodes.Add(node)
-			AllNodes.AddRange(Global_Renamed.AllNodes(node.Nodes))
+			AllNodes.AddRange(Globals.AllNodes(node.Nodes))
 		Next
 	End Function
 End Module
