@@ -57,7 +57,7 @@ Imports SentOrganizer.SentItemsOrganizerShared
            ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String,
            ByVal nShowCmd As Integer) As Integer
 
-    Private Sub Class_Terminate_Renamed()
+    Private Sub Class_Terminate()
         m_engine = Nothing
     End Sub
 

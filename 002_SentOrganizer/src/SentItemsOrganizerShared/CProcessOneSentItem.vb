@@ -19,7 +19,7 @@ Namespace SentItemsOrganizerShared
     Private m_frmChooseOutlookFolders3 As frmChooseOutlookFolders3
     Private WithEvents m_frmChooseOutlookFolders4 As frmChooseOutlookFolders4
 	
-	Private Sub Class_Terminate_Renamed()
+	Private Sub Class_Terminate()
 		
 		m_olItem = Nothing
 		
@@ -941,11 +941,11 @@ L0:
 
 	End Function
 	
-	Private Function IsValidChar(ByRef char_Renamed As Short, ByRef separatorType As sepType, ByRef Separator As String) As Boolean
+	Private Function IsValidChar(ByRef charCode As Short, ByRef separatorType As sepType, ByRef Separator As String) As Boolean
 		
 		If separatorType = sepType.specialSep Then
 			' Both sides are upper-cased, so a letter separator matches in either case.
-			IsValidChar = char_Renamed = VB.Asc(VB.UCase(Separator))
+			IsValidChar = charCode = VB.Asc(VB.UCase(Separator))
 
 		Else
 			Dim valCode As Short
@@ -953,7 +953,7 @@ L0:
 			' outside "0".."Z", then digits, then the symbols between "9" and "A". Whatever is
 			' left is A-Z. The caller upper-cases the character first, so lower-case letters land
 			' in the letter case too.
-			Select Case char_Renamed
+			Select Case charCode
 				Case Is < &H20s
 					' control characters
 					valCode = 4

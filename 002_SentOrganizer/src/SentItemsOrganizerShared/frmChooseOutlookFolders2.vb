@@ -236,7 +236,7 @@ L0:
         On Error GoTo L0
         Dim iErrorNumber As Integer = 2
         Dim iPstLevel As Integer
-        Dim node_Renamed As TreeNode
+        Dim node As TreeNode
         Dim imageKey As String
         Dim newFolderFromForm As frmNewOutlookFolder2
         Dim folder As Outlook.MAPIFolder
@@ -286,17 +286,17 @@ L0:
                 imageKey = GetFolderImage(folder)
                 ' Finds the parent node again by its EntryID key and adds the new node under it,
                 ' keyed by the new EntryID like every other node.
-                node_Renamed = TreeView1.Nodes.Find(m_node.Name, True)(0).Nodes.Add(newFolderEntryId, folder.Name, imageKey)
+                node = TreeView1.Nodes.Find(m_node.Name, True)(0).Nodes.Add(newFolderEntryId, folder.Name, imageKey)
                 ' The new node sits one level below its parent. Example: a parent tagged "2:..."
                 ' gives a child tagged "3:...".
                 iPstLevel = iPstLevel + 1
-                node_Renamed.Tag = CStr(iPstLevel) & ":" & folder.StoreID
+                node.Tag = CStr(iPstLevel) & ":" & folder.StoreID
                 iErrorNumber = 10
-                TreeView1.SelectedNode = node_Renamed
-                node_Renamed.EnsureVisible()
+                TreeView1.SelectedNode = node
+                node.EnsureVisible()
                 TreeView1.Focus()
                 TreeView1.Refresh()
-                node_Renamed = Nothing
+                node = Nothing
                 folder = Nothing
             End If
         End If
@@ -788,8 +788,8 @@ L0:
     '
     '   Get Outlook folders
     '
-    Private Sub GetFolderNames(ByRef olFolders As Outlook.Folders, Optional ByRef parent_Renamed As TreeNode = Nothing)
-        ' Adds olFolders under parent_Renamed, or as root nodes when parent_Renamed is Nothing. It
+    Private Sub GetFolderNames(ByRef olFolders As Outlook.Folders, Optional ByRef parent As TreeNode = Nothing)
+        ' Adds olFolders under parent, or as root nodes when parent is Nothing. It
         ' recurses until m_masterLevel is reached. Root nodes are level 1.
         On Error GoTo L0
 
@@ -798,10 +798,10 @@ L0:
         iErrorNumber = 2
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
-        If parent_Renamed Is Nothing Then
+        If parent Is Nothing Then
             iWot = 0
         Else
-            iWot = CInt(ExtractLevel(CStr(parent_Renamed.Tag)))
+            iWot = CInt(ExtractLevel(CStr(parent.Tag)))
         End If
         iErrorNumber = 4
         iWot = iWot + 1
@@ -818,12 +818,12 @@ L0:
         iErrorNumber = 6
         For i = 1 To olFolders.Count
             Dim imageKey As String
-            Dim node_Renamed As TreeNode
+            Dim node As TreeNode
             iErrorNumber = 8
             tempFolder = CType(olFolders.Item(i), Outlook.MAPIFolder)
             If tempFolder IsNot Nothing Then
                 ' See if at top of tree or not...
-                If parent_Renamed Is Nothing Then
+                If parent Is Nothing Then
                     iErrorNumber = 10
                     ' Root stores are told apart by display name only. A store named exactly
                     ' "Personal Folders" gets its own icon.
@@ -832,18 +832,18 @@ L0:
                     Else
                         imageKey = "TopLevelFolders"
                     End If
-                    node_Renamed = TreeView1.Nodes.Add(tempFolder.EntryID, tempFolder.Name, imageKey)
+                    node = TreeView1.Nodes.Add(tempFolder.EntryID, tempFolder.Name, imageKey)
                     iErrorNumber = 12
                     ' The tag format is "level:StoreID", and ExtractLevel and ExtractStoreId
                     ' depend on every node having it. The node key (Name) is the folder EntryID,
                     ' which NodeExists and Nodes.Find look up.
-                    node_Renamed.Tag = CStr(iWot) & ":" & tempFolder.StoreID
+                    node.Tag = CStr(iWot) & ":" & tempFolder.StoreID
                     ' Show number of unread email messages in AL or AC number
                     If tempFolder.UnReadItemCount > 0 Then
                     End If
                     If tempFolder.Folders IsNot Nothing Then
                         iErrorNumber = 14
-                        GetFolderNames(tempFolder.Folders, node_Renamed)
+                        GetFolderNames(tempFolder.Folders, node)
                     End If
                 Else
                     '   No...fetch only new folder items to add to what we've already got...
@@ -861,15 +861,15 @@ L0:
                     If Not NodeExists(entryId) Then
                         iErrorNumber = 18
                         imageKey = GetFolderImage(tempFolder)
-                        node_Renamed = TreeView1.Nodes.Find(parent_Renamed.Name, True)(0).Nodes.Add(entryId, tempFolder.Name, imageKey)
+                        node = TreeView1.Nodes.Find(parent.Name, True)(0).Nodes.Add(entryId, tempFolder.Name, imageKey)
                         iErrorNumber = 20
-                        node_Renamed.Tag = CStr(iWot) & ":" & tempFolder.StoreID
+                        node.Tag = CStr(iWot) & ":" & tempFolder.StoreID
                         ' Show number of unread email messages in AL or AC number
                         If tempFolder.UnReadItemCount > 0 Then
                         End If
                         If tempFolder.Folders IsNot Nothing Then
                             iErrorNumber = 22
-                            GetFolderNames(tempFolder.Folders, node_Renamed)
+                            GetFolderNames(tempFolder.Folders, node)
                         End If
                     End If
                 End If
@@ -895,14 +895,14 @@ L0:
         End If
         NodeExists = False
         Dim i As Integer
-        Dim node_Renamed As TreeNode
-        For Each node_Renamed In AllNodes(TreeView1.Nodes)
-            If node_Renamed.Name = folderEntryId Then
+        Dim node As TreeNode
+        For Each node In AllNodes(TreeView1.Nodes)
+            If node.Name = folderEntryId Then
                 NodeExists = True
-                node_Renamed = Nothing
+                node = Nothing
                 Exit Function
             End If
-            node_Renamed = Nothing
+            node = Nothing
         Next
         Exit Function
 L0:
@@ -967,19 +967,19 @@ L0:
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.NodeCheck")
         Err.Clear()
     End Sub
-    Private Function ExtractLevel(ByRef tag_Renamed As String) As String
+    Private Function ExtractLevel(ByRef tag As String) As String
         Dim iPos As Integer
-        iPos = InStr(1, tag_Renamed, ":")
+        iPos = InStr(1, tag, ":")
         ' Example: tag "2:ABC" gives "2". A tag without a colon makes Left get a length of -1,
         ' which throws.
-        ExtractLevel = Strings.Left(tag_Renamed, iPos - 1)
+        ExtractLevel = Strings.Left(tag, iPos - 1)
     End Function
-    Private Function ExtractStoreId(ByRef tag_Renamed As String) As String
+    Private Function ExtractStoreId(ByRef tag As String) As String
         Dim iPos As Integer
-        iPos = InStr(1, tag_Renamed, ":")
+        iPos = InStr(1, tag, ":")
         ' Example: tag "2:ABC" gives "ABC". Everything after the first colon is the store id, and
         ' a tag without a colon is returned whole.
-        ExtractStoreId = Strings.Right(tag_Renamed, Len(tag_Renamed) - iPos)
+        ExtractStoreId = Strings.Right(tag, Len(tag) - iPos)
     End Function
     '
     '   We want to make sure that all children at this level of the branch

@@ -734,7 +734,7 @@ L0:
     ''' placeholder. Subfolders that have children of their own get a new placeholder, so the tree
     ''' is only ever loaded one level ahead.
     ''' </summary>
-    Private Sub GetFolderNames(ByRef myBaseRDOParentFolder As Redemption.RDOFolder, Optional ByRef storeName As String = "", Optional ByRef parent_Renamed As TreeNode = Nothing)
+    Private Sub GetFolderNames(ByRef myBaseRDOParentFolder As Redemption.RDOFolder, Optional ByRef storeName As String = "", Optional ByRef parent As TreeNode = Nothing)
         On Error GoTo L0
         Dim i As Integer
         Dim folderEntryId As String
@@ -756,7 +756,7 @@ L0:
         ' Assigned without a cast; Option Strict is Off.
         Dim baseFolder2 As Redemption.RDOFolder2 = myBaseRDOParentFolder
         'First call???
-        If parent_Renamed Is Nothing Then
+        If parent Is Nothing Then
             startingIndex = 4
             folderEntryId = baseFolder2.EntryID
             If storeName <> "" Then
@@ -773,7 +773,7 @@ L0:
             node.Tag = baseFolder2.StoreID
         Else
             'There were child nodes under the parent...need to remove the dummy one
-            dummyNode = parent_Renamed.FirstNode
+            dummyNode = parent.FirstNode
             ' A placeholder is only ever the first child, because it is added before any real
             ' children.
             If dummyNode IsNot Nothing AndAlso dummyNode.Text = m_expandingSubfoldersText Then
@@ -826,7 +826,7 @@ L0:
                     WriteToLog("ENTRYIDS ARE NOT UNIQUE", MsgBoxStyle.OkOnly, "GetFolderNames")
                 End If
                 folderPath = folderEntryId
-                siblingNode = TreeView1.Nodes.Find(parent_Renamed.Name, True)(0).Nodes.Add(folderEntryId, folderName, imgList)
+                siblingNode = TreeView1.Nodes.Find(parent.Name, True)(0).Nodes.Add(folderEntryId, folderName, imgList)
                 siblingNode.Tag = folderStoreId
             End If
             startingIndex = 18

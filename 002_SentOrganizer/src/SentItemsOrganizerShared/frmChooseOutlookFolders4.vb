@@ -1002,13 +1002,13 @@ ErrHandler:
     ''' ByRef parameters here are only read, never reassigned, so callers' variables are not
     ''' changed.
     ''' </summary>
-    Private Sub GetFolderNames(ByRef myBaseRDOParentFolder As Redemption.RDOFolder, Optional ByRef storeName As String = "", Optional ByRef parent_Renamed As TreeNode = Nothing, Optional ByVal expandIt As Boolean = False)
+    Private Sub GetFolderNames(ByRef myBaseRDOParentFolder As Redemption.RDOFolder, Optional ByRef storeName As String = "", Optional ByRef parent As TreeNode = Nothing, Optional ByVal expandIt As Boolean = False)
         '   Purpose:    Loads the treeview with the subfolders of the given parent folder.
         '               Subfolders that have children get a dummy child node and are
         '               filled in when their node is expanded.
         '   Inputs:     myBaseRDOParentFolder - the parent folder
         '               storeName - String, the name of the store to be used for a toplevel folder
-        '               parent_Renamed - TreeNode, the node which gets the subfolders added to it
+        '               parent - TreeNode, the node which gets the subfolders added to it
         '               expandIt - Boolean, load the subfolders of a toplevel folder right away
         On Error GoTo ErrHandler
 
@@ -1038,7 +1038,7 @@ ErrHandler:
 
         'If first time thru for this procedure for a particular store,
         '   then create the outer level node.
-        If parent_Renamed Is Nothing Then
+        If parent Is Nothing Then
             lineNumber = 4
             'The following code occasionally fails with an "Entry not found." error when
             'a store can't be opened.  If it fails, silently bail.
@@ -1067,7 +1067,7 @@ ErrHandler:
                 End If
             End If
         Else
-            d = parent_Renamed.FirstNode
+            d = parent.FirstNode
             lineNumber = 8
             d = Nothing
         End If
@@ -1110,7 +1110,7 @@ ErrHandler:
                 myBaseRDOFolder = Nothing
                 ' topNode is set only in the store-root call made with expandIt. There the first
                 ' level goes straight under the new store node; in every other call it goes under
-                ' parent_Renamed.
+                ' parent.
                 If Not topNode Is Nothing Then
                     WriteToLog("Now Adding " & folderFullname & " to " & myBaseRDOFolder2.FolderPath, MsgBoxStyle.OkOnly, "GetFolderNames")
                     If folderEntryId = saveEntryId Then
@@ -1127,7 +1127,7 @@ ErrHandler:
                         WriteToLog("ENTRYIDS ARE NOT UNIQUE", MsgBoxStyle.OkOnly, "GetFolderNames")
                     End If
                     saveEntryId = folderEntryId
-                    n = parent_Renamed.Nodes.Add(folderEntryId, folderFullname, currentText)
+                    n = parent.Nodes.Add(folderEntryId, folderFullname, currentText)
                     n.Tag = folderStoreId
                 End If
                 lineNumber = 18
