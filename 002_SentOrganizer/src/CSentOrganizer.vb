@@ -15,8 +15,7 @@ Imports SentOrganizer.SentItemsOrganizerShared
     Implements ElnetoInterfaceEngine.IModuleAPI       'Your class must implement this interface
 
     ''' <summary>
-    ''' Reported as Key, saved as AddInId at startup, and part of the apostrophe escape text in
-    ''' index rows.
+    ''' Reported as Key and saved as AddInId at startup.
     ''' </summary>
     Private Const m_addInId As Integer = 39
     Private Const m_toolbarName As String = "Elneto Software"
@@ -1203,10 +1202,10 @@ ProcError:
 
         myReason = 210
 
-        ' The apostrophe becomes the literal text "Chr$(" & m_addInId & ")", so it cannot end the
-        ' single-quoted attribute early. With m_addInId at 39, "R&D's" becomes "R&DChr$(39)s" here
+        ' The apostrophe becomes the literal text "Chr$(39)", so it cannot end the
+        ' single-quoted attribute early. "R&D's" becomes "R&DChr$(39)s" here
         ' and "R&amp;DChr$(39)s" after the & step.
-        vName = Replace(myRDOFolder.Name, "'", "Chr$(" & m_addInId & ")")       'rdo folders have apostrophes too
+        vName = Replace(myRDOFolder.Name, "'", "Chr$(39)")       'rdo folders have apostrophes too
 
         myReason = 212
 
@@ -1218,7 +1217,7 @@ ProcError:
 
         myReason = 216
 
-        vPath = Replace(myRDOFolder.FolderPath, "'", "Chr$(" & m_addInId & ")")  'folder path may have 'in it
+        vPath = Replace(myRDOFolder.FolderPath, "'", "Chr$(39)")  'folder path may have 'in it
 
         myReason = 218
 
@@ -1278,8 +1277,7 @@ ProcError:
 
     ''' <summary>
     ''' Removes every row whose text matches exactly and case-sensitively. The row is built with the
-    ''' same skeleton and escaping as in AddFolder. Because m_addInId is part of the escape text,
-    ''' changing it leaves rows written earlier unmatched.
+    ''' same skeleton and escaping as in AddFolder.
     ''' </summary>
     Private Sub RemoveFolder(ByRef myRDOFolder As Redemption.RDOFolder)                 'for this kind of xml file, below, also look at "TimerPoll13" in ItemEventReceiver project for routines
 
@@ -1300,8 +1298,8 @@ ProcError:
         'turn it to xml
         myReason = 2
 
-        vName = Replace(myRDOFolder.Name, "'", "Chr$(" & m_addInId & ")")       'rdo folders have apostrophes too
-        vPath = Replace(CObj(myRDOFolder).folderPath, "'", "Chr$(" & m_addInId & ")")  'folder path may have 'in it
+        vName = Replace(myRDOFolder.Name, "'", "Chr$(39)")       'rdo folders have apostrophes too
+        vPath = Replace(CObj(myRDOFolder).folderPath, "'", "Chr$(39)")  'folder path may have 'in it
 
         myReason = 4
 
