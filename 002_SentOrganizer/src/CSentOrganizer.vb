@@ -1299,7 +1299,7 @@ ProcError:
         myReason = 2
 
         vName = Replace(myRDOFolder.Name, "'", "Chr$(39)")       'rdo folders have apostrophes too
-        vPath = Replace(CObj(myRDOFolder).folderPath, "'", "Chr$(39)")  'folder path may have 'in it
+        vPath = Replace(myRDOFolder.FolderPath, "'", "Chr$(39)")  'folder path may have 'in it
 
         myReason = 4
 

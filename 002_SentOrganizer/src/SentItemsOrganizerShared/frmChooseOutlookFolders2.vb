@@ -820,7 +820,7 @@ L0:
             Dim imageKey As String
             Dim node As TreeNode
             iErrorNumber = 8
-            tempFolder = CType(olFolders.Item(i), Outlook.MAPIFolder)
+            tempFolder = olFolders.Item(i)
             If tempFolder IsNot Nothing Then
                 ' See if at top of tree or not...
                 If parent Is Nothing Then

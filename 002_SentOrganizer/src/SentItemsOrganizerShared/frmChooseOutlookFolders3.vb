@@ -875,9 +875,9 @@ L0:
         On Error GoTo L0
         Dim localPath As String
         folderPath = olFolderItem.Name
-        If CObj(olFolderItem).Class = Microsoft.Office.Interop.Outlook.OlObjectClass.olFolder Then
+        If olFolderItem.Class = Microsoft.Office.Interop.Outlook.OlObjectClass.olFolder Then
             If Strings.Left(m_olVersion, 1) = "1" Then
-                localPath = CObj(olFolderItem).folderPath
+                localPath = olFolderItem.FolderPath
                 While Strings.Left(localPath, 1) = "\"
                     localPath = Strings.Right(localPath, Len(localPath) - 1)
                 End While
