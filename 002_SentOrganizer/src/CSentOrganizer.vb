@@ -966,10 +966,10 @@ ProcError:
             FileCopy(tmpstring, YSUtil_GetAppDataFolder & "FolderList.xml")                       'overwrite
 
 
-            SaveSetting(YSUtil_GetAppTitle, "SentOrganizer", "Order1", CStr(1))
-            SaveSetting(YSUtil_GetAppTitle, "SentOrganizer", "Order2", CStr(0))
-            SaveSetting(YSUtil_GetAppTitle, "SentOrganizer", "Order3", CStr(0))
-            SaveSetting(YSUtil_GetAppTitle, "SentOrganizer", "Order4", CStr(0))
+            SaveSetting(YSUtil_GetAppTitle, "SentOrganizer", "Order1", CStr(m_confirmationMode))
+            SaveSetting(YSUtil_GetAppTitle, "SentOrganizer", "Order2", CStr(m_doNothingMode))
+            SaveSetting(YSUtil_GetAppTitle, "SentOrganizer", "Order3", CStr(m_doNothingMode))
+            SaveSetting(YSUtil_GetAppTitle, "SentOrganizer", "Order4", CStr(m_doNothingMode))
             SaveSetting(YSUtil_GetAppTitle, "SentOrganizer", "SharedDefaults", CStr(1))
             SaveSetting(YSUtil_GetAppTitle, "SentOrganizer", "PromptOutlookFolder", "False")
             SaveSetting(YSUtil_GetAppTitle, "SentOrganizer", "MoveWanted", CStr(1))

@@ -279,9 +279,9 @@ L0:
 			madeIt = False
 			myPickOutlookFolders = New CExtendedMAPIProperties
 			lineNum = 6
-			WriteToLog("ProcessOneSentItem", "Index: " & curMode & "; Process: " & processWhat & "; (confirmation mode=" & "1" & ")")
+			WriteToLog("ProcessOneSentItem", "Index: " & curMode & "; Process: " & processWhat & "; (confirmation mode=" & m_confirmationMode & ")")
 			
-			If processWhat = 1 Then
+			If processWhat = m_confirmationMode Then
 				PromptOutlookFolder = GetSetting(YSUtil_GetAppTitle(), "SentOrganizer", "PromptOutlookFolder", False)
 				WriteToLog("ProcessOneSentItem", "Always Prompt Wanted: " & PromptOutlookFolder)
 				If PromptOutlookFolder = True Then
@@ -557,14 +557,14 @@ L0:
 					
 				End If
 			End If
-			If processWhat = 2 Then
+			If processWhat = m_keywordMode Then
 				WriteToLog("ProcessOneSentItem", "Entering Keyword Mode")
 				If madeIt = False Then
 					lineNum = 28
 					madeIt = ScanForKeywords(olItem)
 				End If
 			End If
-			If processWhat = 3 Then
+			If processWhat = m_associateContactsMode Then
 				WriteToLog("ProcessOneSentItem", "Entering Contacts Mode")
 				If madeIt = False Then
 					lineNum = 30
