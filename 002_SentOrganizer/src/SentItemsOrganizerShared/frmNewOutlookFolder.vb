@@ -89,7 +89,7 @@ Public Class frmNewOutlookFolder
 	''' Controls are built here rather than in New, so the labels exist only once Load runs; set
 	''' FolderParentName and FolderTypeName before ShowIt.
 	''' </summary>
-	Private Sub frmNewOutlookFolder2_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+	Private Sub frmNewOutlookFolder_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
 		InitializeComponent()
 		lblNewOutlookFolderHolds.Text = m_folderTypeName
 		lblNewOutlookFolderParent.Text = m_folderParentName
