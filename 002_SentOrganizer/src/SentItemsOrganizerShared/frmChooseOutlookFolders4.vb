@@ -161,10 +161,10 @@ ErrHandler:
         Dim folder As Redemption.RDOFolder2
         Dim myRDOSession As Redemption.RDOSession
         Dim fullFolderPath As String
-        Dim pathInfo As String
+        Dim savedStoreId As String
         Dim savedFolderPath As String
-        Dim savedFolderTitle As String
-        Dim digit As Integer
+        Dim savedEntryId As String
+        Dim compResult As Integer
 
         If m_deleted Then
             Exit Function
@@ -261,27 +261,26 @@ ErrHandler:
                             Exit For
                         Else
                             WriteToLog("Comparing " & fullFolderPath & " and " & savedFolderPath, MsgBoxStyle.OkOnly, "ChooseOutlookFolder")
-                            digit = YSUtil_Compare(fullFolderPath, savedFolderPath)
-                            If Not digit = 0 Then
+                            compResult = YSUtil_Compare(fullFolderPath, savedFolderPath)
+                            If Not compResult = 0 Then
                                 WriteToLog("Found it in the list", MsgBoxStyle.OkOnly, "ChooseOutlookFolder")
                                 Exit For
                             End If
                         End If
                     Next i
-                    ' digit starts at 0, so an empty list (slot 1 blank) counts as not found and
+                    ' compResult starts at 0, so an empty list (slot 1 blank) counts as not found and
                     ' the folder is added at the top.
-                    If digit = 0 Then
+                    If compResult = 0 Then
                         WriteToLog("Did not find it in the list...adding it", MsgBoxStyle.OkOnly, "ChooseOutlookFolder")
                         ' Entries are copied from 14 down to 1 so each slot is read before it is
-                        ' overwritten. The old slot 15 is lost. Here savedFolderTitle carries the
-                        ' entry id and pathInfo the store id.
+                        ' overwritten. The old slot 15 is lost.
                         For i = 14 To 1 Step -1
                             savedFolderPath = GetSetting(myMruKey, "SentOrganizer", "MRUFolder" & CStr(i), "")
-                            savedFolderTitle = GetSetting(myMruKey, "SentOrganizer", "MRUEntryId" & CStr(i), "")
-                            pathInfo = GetSetting(myMruKey, "SentOrganizer", "MRUStoreId" & CStr(i), "")
+                            savedEntryId = GetSetting(myMruKey, "SentOrganizer", "MRUEntryId" & CStr(i), "")
+                            savedStoreId = GetSetting(myMruKey, "SentOrganizer", "MRUStoreId" & CStr(i), "")
                             SaveSetting(myMruKey, "SentOrganizer", "MRUFolder" & CStr(i + 1), savedFolderPath)
-                            SaveSetting(myMruKey, "SentOrganizer", "MRUEntryId" & CStr(i + 1), savedFolderTitle)
-                            SaveSetting(myMruKey, "SentOrganizer", "MRUStoreId" & CStr(i + 1), pathInfo)
+                            SaveSetting(myMruKey, "SentOrganizer", "MRUEntryId" & CStr(i + 1), savedEntryId)
+                            SaveSetting(myMruKey, "SentOrganizer", "MRUStoreId" & CStr(i + 1), savedStoreId)
                         Next i
                         f = m_folderList(1)
                         SaveSetting(myMruKey, "SentOrganizer", "MRUFolder1", fullFolderPath)
@@ -345,7 +344,7 @@ ErrHandler:
 
         Dim dr As DialogResult
         Dim errMsg As String
-        Dim currentText As String
+        Dim imageKey As String
         Dim lineNumber As Integer
 
         Dim f As CFolder
@@ -417,10 +416,10 @@ ErrHandler:
                 f2 = folder.Folders.Add(newFolderName)
                 newEntryId = f2.EntryID
                 lineNumber = 8
-                currentText = GetFolderImage(f2)
+                imageKey = GetFolderImage(f2)
                 ' The key is the new entry id and the Tag is the store id, keeping the same
                 ' Name/Tag rule as the nodes added by GetFolderNames.
-                n = m_node.Nodes.Add(newEntryId, f2.Name, currentText)
+                n = m_node.Nodes.Add(newEntryId, f2.Name, imageKey)
                 n.Tag = f2.StoreID
                 lineNumber = 10
                 If vsIndexTab1.SelectedIndex = 0 Then
@@ -824,10 +823,10 @@ ErrHandler:
         Dim iLineNumber As Integer
         Dim parent As TreeNode
         Dim savedFolderPath As String
-        Dim savedFolderTitle As String
+        Dim savedEntryId As String
         Dim errMsg As String
         Dim parentIsOn As String
-        Dim count As Integer
+        Dim compResult As Integer
         Dim index As Integer
 
         On Error GoTo ErrHandler
@@ -945,7 +944,7 @@ ErrHandler:
                         ' The recently used list gets one entry per OK. The path is the last value
                         ' put in pathInfo and the ids come from m_folderList(1), the first folder
                         ' added.
-                        count = 0
+                        compResult = 0
                         myMrukey = YSUtil_GetAppTitle()
                         For index = 1 To 15
                             savedFolderPath = GetSetting(myMrukey, "SentOrganizer", "MRUFolder" & CStr(index), "")
@@ -953,21 +952,21 @@ ErrHandler:
                                 Exit For
                             Else
                                 WriteToLog("Comparing " & pathInfo & " and " & savedFolderPath, MsgBoxStyle.OkOnly, "ChooseOutlookFolder")
-                                count = YSUtil_Compare(pathInfo, savedFolderPath)
-                                If Not count = 0 Then
+                                compResult = YSUtil_Compare(pathInfo, savedFolderPath)
+                                If Not compResult = 0 Then
                                     WriteToLog("Found it in the list", MsgBoxStyle.OkOnly, "ChooseOutlookFolder")
                                     Exit For
                                 End If
                             End If
                         Next index
-                        If count = 0 Then
+                        If compResult = 0 Then
                             WriteToLog("Did not find it in the list...adding it", MsgBoxStyle.OkOnly, "ChooseOutlookFolder")
                             For index = 14 To 1 Step -1
                                 savedFolderPath = GetSetting(myMrukey, "SentOrganizer", "MRUFolder" & CStr(index), "")
-                                savedFolderTitle = GetSetting(myMrukey, "SentOrganizer", "MRUEntryId" & CStr(index), "")
+                                savedEntryId = GetSetting(myMrukey, "SentOrganizer", "MRUEntryId" & CStr(index), "")
                                 thisStoreId = GetSetting(myMrukey, "SentOrganizer", "MRUStoreId" & CStr(index), "")
                                 SaveSetting(myMrukey, "SentOrganizer", "MRUFolder" & CStr(index + 1), savedFolderPath)
-                                SaveSetting(myMrukey, "SentOrganizer", "MRUEntryId" & CStr(index + 1), savedFolderTitle)
+                                SaveSetting(myMrukey, "SentOrganizer", "MRUEntryId" & CStr(index + 1), savedEntryId)
                                 SaveSetting(myMrukey, "SentOrganizer", "MRUStoreId" & CStr(index + 1), thisStoreId)
                             Next index
                             ' m_folderList(1) raises when the list is empty, and the error handler
@@ -1026,7 +1025,7 @@ ErrHandler:
         Dim topNode As TreeNode = Nothing
         Dim myTable1 As Redemption.MAPITable
         Dim conditionalFolder As Boolean
-        Dim currentText As String
+        Dim imageKey As String
         Dim saveFullname As String
         Dim lineNumber As Integer
         Dim saveEntryId As String = ""
@@ -1055,9 +1054,9 @@ ErrHandler:
                 Else
                     folderFullname = myBaseRDOFolder2.Name
                 End If
-                currentText = "PersonalFolders"
+                imageKey = "PersonalFolders"
 
-                topNode = TreeView1.Nodes.Add(folderEntryId, folderFullname, currentText)
+                topNode = TreeView1.Nodes.Add(folderEntryId, folderFullname, imageKey)
                 topNode.Tag = myBaseRDOFolder2.StoreID
                 ' Stores other than the default get just a placeholder. Their folders are fetched
                 ' when the user first expands them.
@@ -1093,7 +1092,7 @@ ErrHandler:
             folderEntryId = CStr(recordset.Fields("EntryID").Value & "")
             folderStoreId = CStr(recordset.Fields("StoreId").Value & "")
             folderDefaultItemType = CStr(recordset.Fields("DefaultItemType").Value & "")
-            currentText = GetContainerFolderImage(folderFullname, folderDefaultItemType)
+            imageKey = GetContainerFolderImage(folderFullname, folderDefaultItemType)
             folderHasSubFolders = CStr(recordset.Fields("HasSubfolders").Value & "")
             conditionalFolder = False
             ' HasSubfolders arrives as a boolean turned to text, so only the text "True" marks a
@@ -1117,7 +1116,7 @@ ErrHandler:
                         WriteToLog("ENTRYIds ARE NOT UNIQUE", MsgBoxStyle.OkOnly, "GetFolderNames")
                     End If
                     saveEntryId = folderEntryId
-                    n = topNode.Nodes.Add(folderEntryId, folderFullname, currentText)
+                    n = topNode.Nodes.Add(folderEntryId, folderFullname, imageKey)
                     lineNumber = 22
                     n.Tag = folderStoreId
                 Else
@@ -1127,7 +1126,7 @@ ErrHandler:
                         WriteToLog("ENTRYIDS ARE NOT UNIQUE", MsgBoxStyle.OkOnly, "GetFolderNames")
                     End If
                     saveEntryId = folderEntryId
-                    n = parent.Nodes.Add(folderEntryId, folderFullname, currentText)
+                    n = parent.Nodes.Add(folderEntryId, folderFullname, imageKey)
                     n.Tag = folderStoreId
                 End If
                 lineNumber = 18
@@ -1400,15 +1399,15 @@ ErrHandler:
     Private Sub LoadImageList()
 
         Dim fullImagePath As String
-        Dim myImageSize As String
+        Dim olName As String
 
         ImageList1.ImageSize = New System.Drawing.Size(18, ImageList1.ImageSize.Height)
         ImageList1.ImageSize = New System.Drawing.Size(ImageList1.ImageSize.Width, 18)
-        myImageSize = "OL2003"
+        olName = "OL2003"
 
         ' Bitmaps are read as "<prefix>-<Name>.bmp" from images\Toolbars under the application
         ' folder. A missing file raises into the caller's handler before m_imageListLoaded is set.
-        fullImagePath = IO.Path.Combine(My.Application.Info.DirectoryPath, "images", "Toolbars", myImageSize)
+        fullImagePath = IO.Path.Combine(My.Application.Info.DirectoryPath, "images", "Toolbars", olName)
 
         ImageList1.Images.Add("MailItems", System.Drawing.Image.FromFile(fullImagePath + "-Inbox.bmp"))
         ImageList1.Images.Add("PostItems", System.Drawing.Image.FromFile(fullImagePath + "-Subfolders.bmp"))
