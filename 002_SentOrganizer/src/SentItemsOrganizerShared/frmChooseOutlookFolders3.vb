@@ -262,9 +262,9 @@ L0:
 
     Private Sub cmdNewFolder_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdNewFolder.Click
         On Error GoTo L0
-        Dim curIndex As Integer = 2
+        Dim lineNumber As Integer = 2
         Dim myNode As TreeNode
-        Dim imgList As String
+        Dim imageKey As String
         Dim myNewFolderForm As frmNewOutlookFolder2
         Dim myNewFolder As Redemption.RDOFolder
         Dim myParentFolder As Redemption.RDOFolder
@@ -273,7 +273,7 @@ L0:
         myBaseFolder.Name = m_node.Text
         myBaseFolder.EntryId = m_node.Name
         myBaseFolder.StoreId = CStr(m_node.Tag)
-        curIndex = 4
+        lineNumber = 4
         ' This uses its own short-lived session, separate from m_myRDOSession. For version 9 it
         ' logs on; later versions share Outlook's MAPI session through MAPIOBJECT.
         Dim mySession As Redemption.RDOSession = CreateObject("SSOutlook.SSRDOSession", "")
@@ -306,21 +306,21 @@ L0:
                 myNewFolderForm.lblNewOutlookFolderHolds.Text = "Mail Items"
             End If
             myNewFolderForm.lblNewOutlookFolderParent.Text = myParentFolder.Name
-            Dim strPlaceholderName As String = myNewFolderForm.ShowIt()
+            Dim newFolderName As String = myNewFolderForm.ShowIt()
 
             ' An empty name from the new-folder dialog means nothing is created.
-            If strPlaceholderName <> "" Then
-                curIndex = 6
-                myNewFolder = myParentFolder.Folders.Add(strPlaceholderName)
-                Dim strYY As String = myNewFolder.EntryID
-                curIndex = 8
+            If newFolderName <> "" Then
+                lineNumber = 6
+                myNewFolder = myParentFolder.Folders.Add(newFolderName)
+                Dim newEntryId As String = myNewFolder.EntryID
+                lineNumber = 8
 
-                imgList = GetFolderImage(myNewFolder)
+                imageKey = GetFolderImage(myNewFolder)
                 ' Finds the parent again by its EntryID key across the whole tree. The new node
                 ' follows the tree rule: key is the EntryID, Tag is the StoreID.
-                myNode = TreeView1.Nodes.Find(m_node.Name, True)(0).Nodes.Add(strYY, myNewFolder.Name, imgList)
+                myNode = TreeView1.Nodes.Find(m_node.Name, True)(0).Nodes.Add(newEntryId, myNewFolder.Name, imageKey)
                 myNode.Tag = CStr(myNewFolder.StoreID)
-                curIndex = 10
+                lineNumber = 10
                 TreeView1.SelectedNode = myNode
                 myNode.EnsureVisible()
                 TreeView1.Focus()
@@ -336,7 +336,7 @@ L0:
         mySession = Nothing
         Exit Sub
 L0:
-        Call YSUtil_MsgBox("Error occurred at line " & CStr(curIndex) & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.NewFolder")
+        Call YSUtil_MsgBox("Error occurred at line " & CStr(lineNumber) & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.NewFolder")
     End Sub
 
     ''' <summary>
@@ -389,7 +389,7 @@ L0:
     ''' </summary>
     Public Function ShowIt() As Boolean
         On Error GoTo L0
-        Dim curIndex As Integer = 2
+        Dim lineNumber As Integer = 2
         Dim bFlushCache As Boolean
         Dim useNot As Integer
         Dim folderEntryId As String
@@ -416,7 +416,7 @@ L0:
         m_pickedMRU = False
         m_errorOccurred = False
         thisNode = Nothing
-        curIndex = 10
+        lineNumber = 10
         ' Created once and then reused. Version 9 logs on; later versions attach to Outlook's own
         ' MAPI session.
         If m_myRDOSession Is Nothing Then
@@ -480,11 +480,11 @@ L0:
         Else
             Call ShowLefts()
         End If
-        curIndex = 8
+        lineNumber = 8
         If Not m_imageListLoaded Then
             Call LoadImageList()
         End If
-        curIndex = 12
+        lineNumber = 12
         ' The inbox IDs must be known before the tree is built, because GetFolderNames compares
         ' each row against them to find the inbox node.
         If m_defaultInboxNode Is Nothing Then
@@ -494,7 +494,7 @@ L0:
             m_defaultInboxFullPath = defaultInbox.FolderPath
             defaultInbox = Nothing
         End If
-        curIndex = 14
+        lineNumber = 14
 
         If Not m_nameSpace Is Nothing Then
             If Not m_nameSpace.Folders Is Nothing Then
@@ -541,7 +541,7 @@ L0:
                     End If
                 End If
 
-                curIndex = 20
+                lineNumber = 20
                 ' If the last chosen folder was not found, the default inbox is revealed and
                 ' bolded instead. It also becomes m_node, so New Folder works before any click.
                 If thisNode Is Nothing Then
@@ -558,7 +558,7 @@ L0:
                 End If
                 thisNode = Nothing
 
-                curIndex = 22
+                lineNumber = 22
                 txtEmailTo.Text = m_emailTo
                 ToolTip1.SetToolTip(txtEmailTo, m_emailTo)
                 txtSubject.Text = m_emailSubject
@@ -581,7 +581,7 @@ L0:
                     ShowIt = False
                 Else
                     On Error GoTo L0
-                    curIndex = 30
+                    lineNumber = 30
                     ' DoEvents lets the button, tree and MRU handlers run. Sleep keeps the loop
                     ' from spinning. The caller does not get control back until one of those
                     ' handlers clears m_keepGoing.
@@ -591,7 +591,7 @@ L0:
                     End While
 
                     If m_deleted Then
-                        curIndex = 32
+                        lineNumber = 32
                         m_folderList = Nothing
 
                         ' The Deleted Items folder of the session's default store.
@@ -606,11 +606,11 @@ L0:
                         f = Nothing
                         myFolder = Nothing
                     ElseIf m_pickedMRU Then
-                        curIndex = 34
+                        lineNumber = 34
                     ElseIf Not m_cancelled Then
                         'If just one single folder is checked...we need to deal with it in one way
                         'If multiple are checked...we need to deal with it in another way
-                        curIndex = 36
+                        lineNumber = 36
                         ' The list is rebuilt from the selected node, or in multi-folder mode the
                         ' checked keyed nodes. folderPath keeps the first one's FullPath for the MRU.
                         m_folderList = Nothing
@@ -724,7 +724,7 @@ L0:
         Exit Function
 L0:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-        Call YSUtil_MsgBox("Error occurred at line " & CStr(curIndex) & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "frmChooseOutlookFolders3.ChooseOutlookFolders")
+        Call YSUtil_MsgBox("Error occurred at line " & CStr(lineNumber) & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "frmChooseOutlookFolders3.ChooseOutlookFolders")
         ShowIt = False
 
     End Function
@@ -740,16 +740,16 @@ L0:
         Dim folderEntryId As String
         Dim folderStoreId As String
         Dim folderName As String
-        Dim imgList As String
+        Dim imageKey As String
         Dim rc As Integer
-        Dim folderPath As String = ""
+        Dim previousEntryId As String = ""
         Dim myFolder As Redemption.RDOFolder
         Dim node As TreeNode = Nothing
-        Dim startingIndex As Integer
+        Dim lineNumber As Integer
         Dim objFolder As Object
         Dim myExpandingNode As System.Windows.Forms.TreeNode = Nothing
         Dim dummyNode As TreeNode
-        startingIndex = 2
+        lineNumber = 2
         Dim siblingNode As TreeNode = Nothing
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
@@ -757,7 +757,7 @@ L0:
         Dim baseFolder2 As Redemption.RDOFolder2 = myBaseRDOParentFolder
         'First call???
         If parent Is Nothing Then
-            startingIndex = 4
+            lineNumber = 4
             folderEntryId = baseFolder2.EntryID
             If storeName <> "" Then
                 folderName = storeName
@@ -765,11 +765,11 @@ L0:
                 folderName = baseFolder2.Name
             End If
 
-            imgList = "PersonalFolders"
-            startingIndex = 6
+            imageKey = "PersonalFolders"
+            lineNumber = 6
             ' The root is named after the store when a store name is given. AfterExpand builds
             ' paths from these names, so they must match what GetFolderFromPath expects.
-            node = TreeView1.Nodes.Add(folderEntryId, folderName, imgList)
+            node = TreeView1.Nodes.Add(folderEntryId, folderName, imageKey)
             node.Tag = baseFolder2.StoreID
         Else
             'There were child nodes under the parent...need to remove the dummy one
@@ -781,55 +781,55 @@ L0:
             End If
             dummyNode = Nothing
         End If
-        startingIndex = 10
+        lineNumber = 10
         Dim baseFolders As Redemption.RDOFolders = baseFolder2.Folders
         Dim folderTable As Redemption.MAPITable = baseFolders.MAPITable
-        startingIndex = 12
+        lineNumber = 12
 
         ' One table query returns a row for each direct subfolder. Only the FullName, EntryID and
         ' StoreId columns are read below.
         objFolder = folderTable.ExecSQL("SELECT FullName, EntryID, ""http://schemas.microsoft.com/mapi/proptag/0x0FFB0102"" As StoreId, ""http://schemas.microsoft.com/mapi/proptag/0x66380003"" As ChildCount FROM Folders")
-        startingIndex = 14
+        lineNumber = 14
         ' Rows are read in step with MoveNext at the bottom of the loop. Any new exit from the
         ' loop body must still advance the cursor.
         For rc = 1 To objFolder.RecordCount
-            startingIndex = 16
+            lineNumber = 16
             ' Appending "" forces each field value to a String.
             folderName = objFolder.Fields("FullName").Value & ""
             folderEntryId = objFolder.Fields("EntryID").Value & ""
             folderStoreId = objFolder.Fields("StoreId").Value & ""
-            startingIndex = 18
+            lineNumber = 18
             myFolder = GetFolder(folderEntryId, folderStoreId)
 
-            imgList = GetFolderImage(myFolder)
+            imageKey = GetFolderImage(myFolder)
 
             ' The number of subfolders decides whether a placeholder child is added.
             i = myFolder.Folders.Count
             myFolder = Nothing
             If Not node Is Nothing Then
                 WriteToLog("Now Adding " & folderName & " to " & baseFolder2.Name, MsgBoxStyle.OkOnly, "GetFolderNames")
-                ' folderPath holds the previous row's EntryID here, so only back-to-back
+                ' previousEntryId holds the previous row's EntryID here, so only back-to-back
                 ' duplicates are logged.
-                If folderEntryId = folderPath Then
+                If folderEntryId = previousEntryId Then
                     WriteToLog("ENTRYIds ARE NOT UNIQUE", MsgBoxStyle.OkOnly, "GetFolderNames")
                 End If
-                folderPath = folderEntryId
+                previousEntryId = folderEntryId
                 ' Parents are found again by key across the whole tree. If the same EntryID
                 ' appeared twice, the first match would be used.
-                siblingNode = TreeView1.Nodes.Find(node.Name, True)(0).Nodes.Add(folderEntryId, folderName, imgList)
-                startingIndex = 22
+                siblingNode = TreeView1.Nodes.Find(node.Name, True)(0).Nodes.Add(folderEntryId, folderName, imageKey)
+                lineNumber = 22
                 siblingNode.Tag = folderStoreId
             Else
-                startingIndex = 24
+                lineNumber = 24
                 WriteToLog("Adding " & folderName & " to " & baseFolder2.Name, MsgBoxStyle.OkOnly, "GetFolderNames")
-                If folderEntryId = folderPath Then
+                If folderEntryId = previousEntryId Then
                     WriteToLog("ENTRYIDS ARE NOT UNIQUE", MsgBoxStyle.OkOnly, "GetFolderNames")
                 End If
-                folderPath = folderEntryId
-                siblingNode = TreeView1.Nodes.Find(parent.Name, True)(0).Nodes.Add(folderEntryId, folderName, imgList)
+                previousEntryId = folderEntryId
+                siblingNode = TreeView1.Nodes.Find(parent.Name, True)(0).Nodes.Add(folderEntryId, folderName, imageKey)
                 siblingNode.Tag = folderStoreId
             End If
-            startingIndex = 18
+            lineNumber = 18
             If i > 0 Then
                 ' The placeholder has an empty key, so Find by EntryID never returns it. Its text
                 ' is what marks it.
@@ -841,7 +841,7 @@ L0:
                     m_defaultInboxNode = siblingNode
                 End If
             End If
-            startingIndex = 20
+            lineNumber = 20
             objFolder.MoveNext()
             siblingNode = Nothing
             dummyNode = Nothing
@@ -861,7 +861,7 @@ L0:
         Exit Sub
 L0:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
-        Call YSUtil_MsgBox("Error occurred at line " & CStr(startingIndex) & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.GetFolderNames")
+        Call YSUtil_MsgBox("Error occurred at line " & CStr(lineNumber) & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.GetFolderNames")
         Err.Clear()
     End Sub
 
