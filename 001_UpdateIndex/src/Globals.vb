@@ -2,7 +2,7 @@ Imports Redemption
 Imports ElnetoShared.CYSUtil
 Imports Outlook = Microsoft.Office.Interop.Outlook
 
-Module Global_Renamed
+Module Globals
     Public Const m_section As String = "SentOrganizer"
     Public Const m_friendlyName As String = "Sent Items Organizer"
     Public m_keepGoing As Boolean
