@@ -120,7 +120,7 @@ ErrorHandler:
         Dim profileName As String
         Dim delayLength As Integer
         Dim bOK As Boolean
-        Dim updateTfile1Visible As Integer
+        Dim updateIndexVisible As Integer
         Dim pathName As String
 
         ' Reset on every run so a previous cancel does not carry over.
@@ -147,12 +147,12 @@ ErrorHandler:
 
         lngErrNum = 6
         'Check to see if the Folders window should be visible
-        updateTfile1Visible = GetSetting(YSUtil_GetAppTitle(), m_section, "UpdateIndexVisible", CStr(0))
+        updateIndexVisible = GetSetting(YSUtil_GetAppTitle(), m_section, "UpdateIndexVisible", CStr(0))
         ' The form is only touched when called on its own thread. From any other thread,
         ' visibility and labels are left as they are.
         If (m_frmUpdateIndex.InvokeRequired) Then
             'do nothing
-        ElseIf (updateTfile1Visible <> 0) Then
+        ElseIf (updateIndexVisible <> 0) Then
             m_frmUpdateIndex.Visible = True
         Else
             m_frmUpdateIndex.Visible = False
@@ -409,7 +409,7 @@ ErrorHandler:
         Dim olChildFolder2 As Redemption.RDOFolder2
         Dim returnedXML As String
         Dim keepGoingWanted As Integer
-        Dim updateTfile1Visible As Integer
+        Dim updateIndexVisible As Integer
         Dim strName As String
 
         errNum = 2
@@ -446,10 +446,10 @@ ErrorHandler:
                 errNum = 10
                 ' Visibility is read again for each folder, so changing the setting during a run
                 ' takes effect on the next folder.
-                updateTfile1Visible = GetSetting(YSUtil_GetAppTitle(), m_section, "UpdateIndexVisible", CStr(0))
+                updateIndexVisible = GetSetting(YSUtil_GetAppTitle(), m_section, "UpdateIndexVisible", CStr(0))
                 If (m_frmUpdateIndex.InvokeRequired) Then
                     'do nothing
-                ElseIf (updateTfile1Visible <> 0) Then
+                ElseIf (updateIndexVisible <> 0) Then
                     m_frmUpdateIndex.Visible = True
                 Else
                     m_frmUpdateIndex.Visible = False
@@ -457,7 +457,7 @@ ErrorHandler:
 
 
                 errNum = 12
-                If updateTfile1Visible Then
+                If updateIndexVisible Then
 
                     If (m_frmUpdateIndex.InvokeRequired) Then
                         'do nothing
