@@ -113,7 +113,7 @@ ErrorHandler:
         Dim rdoFolder As Redemption.RDOFolder
         Dim strXMLLines As String
         Dim strXMLFileContents As String
-        Dim strUpdatedBInvList As String
+        Dim strUpdatedFolderList As String
         Dim i As Integer
         Dim rdoSession As Redemption.RDOSession
         Dim sessionProfileName As String
@@ -226,13 +226,13 @@ ErrorHandler:
 
             ' FolderList.xml is a template whose placeholder receives the rows. The result is
             ' written to MyFolderList.xml, so the template itself is never changed.
-            strUpdatedBInvList = Replace(strXMLFileContents, _
+            strUpdatedFolderList = Replace(strXMLFileContents, _
                 "*** My Folder List ***", _
                 strXMLLines)
 
             pathName = YSUtil_GetAppDataFolder(False) & "MyFolderList.xml"
 
-            bOK = SaveIndexFile(pathName, strUpdatedBInvList)
+            bOK = SaveIndexFile(pathName, strUpdatedFolderList)
             If Not bOK Then GoTo ErrorHandler
 
             WriteToLog("Index was rebuilt successfully.", MsgBoxStyle.OkOnly, m_friendlyName)
