@@ -175,7 +175,7 @@ ErrorHandler:
 
         lngErrNum = 10
         'Should we delay when we rebuild -- extend the rebuild?
-        If rdoSession.ExchangeConnectionMode = 0 Then
+        If rdoSession.ExchangeConnectionMode = Redemption.rdoExchangeConnectionMode.olNoExchange Then
             delayLength = 0
         Else
             delayLength = GetSetting(YSUtil_GetAppTitle(), m_section, "DelayLength", CStr(100))
@@ -193,7 +193,7 @@ ErrorHandler:
             On Error Resume Next
             lngErrNum = 122
             'Don't want to index public folders but need to know their name
-            rdoFolder = rdoSession.GetDefaultFolder(18)
+            rdoFolder = rdoSession.GetDefaultFolder(Redemption.rdoDefaultFolders.olPublicFoldersAllPublicFolders)
             If Not rdoFolder Is Nothing Then
                 lngErrNum = 124
                 m_publicFoldersName = rdoFolder.Name
@@ -287,7 +287,7 @@ ErrorHandler:
         If lngErrNum > 6 Then
             YSUtil_MsgBox( _
                 "Profile Name: " & profileName, _
-                0, _
+                MsgBoxStyle.OkOnly, _
                 "SentOrganizer.BuildIndex")
         End If
 
@@ -338,7 +338,7 @@ ErrorHandler:
 ' Warns and returns an empty string, so one bad store does not abort the whole rebuild.
 ErrorHandler:
         errMsg = "Warning: Could not process store at line " & lngErrNum & ".  Reason: " & Err.Description
-        YSUtil_MsgBox(errMsg, 0, _
+        YSUtil_MsgBox(errMsg, MsgBoxStyle.OkOnly, _
             "SentOrganizer.ProcessNextStore")
         Exit Function
     End Function
