@@ -3,7 +3,7 @@ Imports ElnetoInterfaceEngine
 Imports SentOrganizerProp
 Imports Outlook = Microsoft.Office.Interop.Outlook
 
-''' <summary>The options page (UC1) in the host's options dialog, driven as a user drives it (J10-J17).</summary>
+''' <summary>The options page (UC1) in the host's options dialog, driven as a user drives it.</summary>
 Public Class OptionsPageTests
     Private Const Jane As String = "Mailbox - Jane Doe"
     Private Const Projects As String = Jane & "\Inbox\Projects"
@@ -211,7 +211,7 @@ Public Class OptionsPageTests
                 Menu(keywords, "&Edit", 1)
                 Assert.Equal({key & "|invoice, budget|" & Projects}, GridRows(keywords))
 
-                ' J8c: the add-in files a sent mail by the rule made here.
+                ' The add-in files a sent mail by the rule made here.
                 Ctl(Of ComboBox)(dialog, "cboOrder1").SelectedIndex = 2
                 dialog.OkButton.PerformClick()
                 Send(host, "Budget for March", "Bob Smith <bob@example.com>")
@@ -272,7 +272,7 @@ Public Class OptionsPageTests
                                                          End Sub, Customers)
                 Menu(contacts, "&Edit", 2)
 
-                ' J8d: the add-in files sent mail by both rules.
+                ' The add-in files sent mail by both rules.
                 Ctl(Of ComboBox)(dialog, "cboOrder1").SelectedIndex = 3
                 dialog.OkButton.PerformClick()
                 Send(host, "To Carol", "Carol King <carol@example.com>")
@@ -304,7 +304,7 @@ Public Class OptionsPageTests
                              {"FromAccount1", "FromOutlookFolderName1", "FromOutlookFolderEntryId1", "FromOutlookFolderStoreId1"}.Select(Function(s) env.Setting(s)))
                 Assert.Equal({"", "", "", ""}, {"FromAccount2", "FromOutlookFolderName2", "FromOutlookFolderEntryId2", "FromOutlookFolderStoreId2"}.Select(Function(s) env.Setting(s)))
 
-                ' J8b: the add-in files by the override saved here.
+                ' The add-in files by the override saved here.
                 Dim item As Object = host.App.CreateItem(Outlook.OlItemType.olMailItem)
                 item.Subject = "From a partner" : item.To = "Bob Smith <bob@example.com>" : item.From = "Rep <rep@partner.example.com>"
                 item.Send()

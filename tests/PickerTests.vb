@@ -2,7 +2,7 @@ Imports ElnetoInterfaceEngine
 Imports SentOrganizer.SentItemsOrganizerShared
 Imports Outlook = Microsoft.Office.Interop.Outlook
 
-''' <summary>Send And File and the folder picker (J7, J9), driven as a user drives the dialogs.</summary>
+''' <summary>Send And File and the folder picker, driven as a user drives the dialogs.</summary>
 Public Class PickerTests
     Private Const Jane As String = "Mailbox - Jane Doe"
 

@@ -1,7 +1,7 @@
 Imports ElnetoInterfaceEngine
 Imports Outlook = Microsoft.Office.Interop.Outlook
 
-''' <summary>Sent mail organized as it lands in Sent Items: the passes of CProcessOneSentItem (J8).</summary>
+''' <summary>Sent mail organized as it lands in Sent Items: the passes of CProcessOneSentItem.</summary>
 Public Class ProcessingTests
     Private Const Jane As String = "Mailbox - Jane Doe"
 

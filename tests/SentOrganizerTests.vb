@@ -1,6 +1,6 @@
 Imports ElnetoInterfaceEngine
 
-''' <summary>The add-in as the engine's host program loads it (J4-J6).</summary>
+''' <summary>The add-in as the engine's host program loads it.</summary>
 Public Class SentOrganizerTests
     Friend Shared Sub MakeMailbox(ByVal env As TestEnv)
         env.AddStore("Mailbox - Jane Doe", "Jane Doe <jane@example.com>", True, "Inbox\Projects", "Sent Items", "Deleted Items")
