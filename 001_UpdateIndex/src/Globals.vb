@@ -2,7 +2,7 @@ Imports Redemption
 Imports ElnetoShared.CYSUtil
 Imports Outlook = Microsoft.Office.Interop.Outlook
 
-Module Global_Renamed
+Module Globals
     Public Const m_section As String = "SentOrganizer"
     Public Const m_friendlyName As String = "Sent Items Organizer"
     Public m_keepGoing As Boolean
@@ -113,14 +113,14 @@ ErrorHandler:
         Dim rdoFolder As Redemption.RDOFolder
         Dim strXMLLines As String
         Dim strXMLFileContents As String
-        Dim strUpdatedBInvList As String
+        Dim strUpdatedFolderList As String
         Dim i As Integer
         Dim rdoSession As Redemption.RDOSession
         Dim sessionProfileName As String
         Dim profileName As String
         Dim delayLength As Integer
         Dim bOK As Boolean
-        Dim updateTfile1Visible As Integer
+        Dim updateIndexVisible As Integer
         Dim pathName As String
 
         ' Reset on every run so a previous cancel does not carry over.
@@ -147,12 +147,12 @@ ErrorHandler:
 
         lngErrNum = 6
         'Check to see if the Folders window should be visible
-        updateTfile1Visible = GetSetting(YSUtil_GetAppTitle(), m_section, "UpdateIndexVisible", CStr(0))
+        updateIndexVisible = GetSetting(YSUtil_GetAppTitle(), m_section, "UpdateIndexVisible", CStr(0))
         ' The form is only touched when called on its own thread. From any other thread,
         ' visibility and labels are left as they are.
         If (m_frmUpdateIndex.InvokeRequired) Then
             'do nothing
-        ElseIf (updateTfile1Visible <> 0) Then
+        ElseIf (updateIndexVisible <> 0) Then
             m_frmUpdateIndex.Visible = True
         Else
             m_frmUpdateIndex.Visible = False
@@ -175,7 +175,7 @@ ErrorHandler:
 
         lngErrNum = 10
         'Should we delay when we rebuild -- extend the rebuild?
-        If rdoSession.ExchangeConnectionMode = 0 Then
+        If rdoSession.ExchangeConnectionMode = Redemption.rdoExchangeConnectionMode.olNoExchange Then
             delayLength = 0
         Else
             delayLength = GetSetting(YSUtil_GetAppTitle(), m_section, "DelayLength", CStr(100))
@@ -193,7 +193,7 @@ ErrorHandler:
             On Error Resume Next
             lngErrNum = 122
             'Don't want to index public folders but need to know their name
-            rdoFolder = rdoSession.GetDefaultFolder(18)
+            rdoFolder = rdoSession.GetDefaultFolder(Redemption.rdoDefaultFolders.olPublicFoldersAllPublicFolders)
             If Not rdoFolder Is Nothing Then
                 lngErrNum = 124
                 m_publicFoldersName = rdoFolder.Name
@@ -226,13 +226,13 @@ ErrorHandler:
 
             ' FolderList.xml is a template whose placeholder receives the rows. The result is
             ' written to MyFolderList.xml, so the template itself is never changed.
-            strUpdatedBInvList = Replace(strXMLFileContents, _
+            strUpdatedFolderList = Replace(strXMLFileContents, _
                 "*** My Folder List ***", _
                 strXMLLines)
 
             pathName = YSUtil_GetAppDataFolder(False) & "MyFolderList.xml"
 
-            bOK = SaveIndexFile(pathName, strUpdatedBInvList)
+            bOK = SaveIndexFile(pathName, strUpdatedFolderList)
             If Not bOK Then GoTo ErrorHandler
 
             WriteToLog("Index was rebuilt successfully.", MsgBoxStyle.OkOnly, m_friendlyName)
@@ -287,7 +287,7 @@ ErrorHandler:
         If lngErrNum > 6 Then
             YSUtil_MsgBox( _
                 "Profile Name: " & profileName, _
-                0, _
+                MsgBoxStyle.OkOnly, _
                 "SentOrganizer.BuildIndex")
         End If
 
@@ -338,7 +338,7 @@ ErrorHandler:
 ' Warns and returns an empty string, so one bad store does not abort the whole rebuild.
 ErrorHandler:
         errMsg = "Warning: Could not process store at line " & lngErrNum & ".  Reason: " & Err.Description
-        YSUtil_MsgBox(errMsg, 0, _
+        YSUtil_MsgBox(errMsg, MsgBoxStyle.OkOnly, _
             "SentOrganizer.ProcessNextStore")
         Exit Function
     End Function
@@ -409,7 +409,7 @@ ErrorHandler:
         Dim olChildFolder2 As Redemption.RDOFolder2
         Dim returnedXML As String
         Dim keepGoingWanted As Integer
-        Dim updateTfile1Visible As Integer
+        Dim updateIndexVisible As Integer
         Dim strName As String
 
         errNum = 2
@@ -446,10 +446,10 @@ ErrorHandler:
                 errNum = 10
                 ' Visibility is read again for each folder, so changing the setting during a run
                 ' takes effect on the next folder.
-                updateTfile1Visible = GetSetting(YSUtil_GetAppTitle(), m_section, "UpdateIndexVisible", CStr(0))
+                updateIndexVisible = GetSetting(YSUtil_GetAppTitle(), m_section, "UpdateIndexVisible", CStr(0))
                 If (m_frmUpdateIndex.InvokeRequired) Then
                     'do nothing
-                ElseIf (updateTfile1Visible <> 0) Then
+                ElseIf (updateIndexVisible <> 0) Then
                     m_frmUpdateIndex.Visible = True
                 Else
                     m_frmUpdateIndex.Visible = False
@@ -457,7 +457,7 @@ ErrorHandler:
 
 
                 errNum = 12
-                If updateTfile1Visible Then
+                If updateIndexVisible Then
 
                     If (m_frmUpdateIndex.InvokeRequired) Then
                         'do nothing
