@@ -14,7 +14,7 @@ Imports ElnetoShared
 		m_AssociateRowList = New Collection
 		Load()
 	End Sub
-	Private Sub Class_Terminate_Renamed()
+	Private Sub Class_Terminate()
 		' Upon termination of the class, save the Association Row Collection.
 		Save()
 		'UPGRADE_NOTE: Object m_AssociateRowList may not be destroyed until it is garbage collected.

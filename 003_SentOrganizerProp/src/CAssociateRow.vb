@@ -19,7 +19,7 @@ Imports ElnetoShared
 	''' <summary>
 	''' Starting with empty collections lets callers read and Add before any setter runs.
 	''' </summary>
-	Private Sub Class_Initialize_Renamed()
+	Private Sub Class_Initialize()
 		m_contactNames = New Collection
 		m_contactTags = New Collection
 		m_folderEntryIds = New Collection
@@ -28,14 +28,14 @@ Imports ElnetoShared
 	End Sub
 	Public Sub New()
 		MyBase.New()
-		Class_Initialize_Renamed()
+		Class_Initialize()
 	End Sub
 	
 	''' <summary>
 	''' Only drops this object's references; a collection also held by the loader or another row
 	''' stays alive.
 	''' </summary>
-	Private Sub Class_Terminate_Renamed()
+	Private Sub Class_Terminate()
 		'UPGRADE_NOTE: Object m_contactNames may not be destroyed until it is garbage collected.
 		m_contactNames = Nothing
 		'UPGRADE_NOTE: Object m_contactTags may not be destroyed until it is garbage collected.
@@ -48,7 +48,7 @@ Imports ElnetoShared
 		m_folderStoreIds = Nothing
 	End Sub
 	Protected Overrides Sub Finalize()
-		Class_Terminate_Renamed()
+		Class_Terminate()
 		MyBase.Finalize()
 	End Sub
 	

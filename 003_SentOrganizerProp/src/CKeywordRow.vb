@@ -19,7 +19,7 @@ Imports ElnetoShared
 	''' <summary>
 	''' Empty collections let callers read and Add before any setter runs.
 	''' </summary>
-	Private Sub Class_Initialize_Renamed()
+	Private Sub Class_Initialize()
 		m_keywordNames = New Collection
 		m_contactTags = New Collection
 		m_folderEntryIds = New Collection
@@ -28,13 +28,13 @@ Imports ElnetoShared
 	End Sub
 	Public Sub New()
 		MyBase.New()
-		Class_Initialize_Renamed()
+		Class_Initialize()
 	End Sub
 	
 	''' <summary>
 	''' Only drops this object's references; collections also held by the loader stay alive.
 	''' </summary>
-	Private Sub Class_Terminate_Renamed()
+	Private Sub Class_Terminate()
 		'UPGRADE_NOTE: Object m_keywordNames may not be destroyed until it is garbage collected.
 		m_keywordNames = Nothing
 		'UPGRADE_NOTE: Object m_contactTags may not be destroyed until it is garbage collected.
@@ -47,7 +47,7 @@ Imports ElnetoShared
 		m_folderStoreIds = Nothing
 	End Sub
 	Protected Overrides Sub Finalize()
-		Class_Terminate_Renamed()
+		Class_Terminate()
 		MyBase.Finalize()
 	End Sub
 	

@@ -13,7 +13,7 @@ Imports ElnetoShared
 		m_KeywordRowList = New Collection
 		Load()
 	End Sub
-	Private Sub Class_Terminate_Renamed()
+	Private Sub Class_Terminate()
 		' Upon termination of the class, save the Keyword Row Collection.
 		Save()
 		'UPGRADE_NOTE: Object m_KeywordRowList may not be destroyed until it is garbage collected.
