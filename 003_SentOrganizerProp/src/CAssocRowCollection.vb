@@ -50,7 +50,7 @@ Imports ElnetoShared
 	End Function
 	
 	Public Function Load() As Boolean
-		On Error GoTo Err_Renamed
+		On Error GoTo Err
 		Dim associateRow As CAssociateRow
 		Dim contactNames As Collection
 		Dim numberOfContacts As Integer
@@ -198,7 +198,7 @@ Imports ElnetoShared
 		Load = True
 		Exit Function
 		
-Err_Renamed: 
+Err: 
 		' Display a message to the user if errors are encountered.
 		CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "SentOrganizer.CAssociateRows.Load")
 		'UPGRADE_NOTE: Object associateRow may not be destroyed until it is garbage collected.
@@ -210,7 +210,7 @@ Err_Renamed:
 	''' matches or after an error is shown.
 	''' </summary>
 	Public Function Find(ByRef Key As Integer) As CAssociateRow
-		On Error GoTo Err_Renamed
+		On Error GoTo Err
 		
 		Dim scanIndex As Short
 		Dim scanAssociateRow As CAssociateRow
@@ -231,7 +231,7 @@ Err_Renamed:
 		Find = resultAssociateRow
 		Exit Function
 		
-Err_Renamed: 
+Err: 
 		CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "SentOrganizer.CAssocRowCollection.Find")
 		'UPGRADE_NOTE: Object scanAssociateRow may not be destroyed until it is garbage collected.
 		scanAssociateRow = Nothing
