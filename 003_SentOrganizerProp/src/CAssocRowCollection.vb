@@ -64,7 +64,7 @@ Imports ElnetoShared
 		Dim folderCount As Integer
 		Dim collectionLength As Short
 		Dim newRow As Boolean
-		Dim UBounder As Short
+		Dim iStep As Short
 		Dim eidCount As Short
 		Dim nameCount As Short
 		Dim tagCount As Short
@@ -113,7 +113,7 @@ Imports ElnetoShared
 				End If
 				
 				
-				UBounder = 10
+				iStep = 10
 				RowKey = InStr(parse1, "AssocContactCount")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))
@@ -122,7 +122,7 @@ Imports ElnetoShared
 					numberOfContacts = CInt(tmpString)
 				End If
 				
-				UBounder = 12
+				iStep = 12
 				RowKey = InStr(parse1, "AssocContactName")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))
@@ -130,7 +130,7 @@ Imports ElnetoShared
 					contactNames.Add(tmpString)
 				End If
 				
-				UBounder = 14
+				iStep = 14
 				RowKey = InStr(parse1, "AssocContactTag")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))
@@ -138,14 +138,14 @@ Imports ElnetoShared
 					tagName.Add(tmpString)
 				End If
 				
-				UBounder = 16
+				iStep = 16
 				RowKey = InStr(parse1, "AssocFolderCount")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))
 					folderCount = CInt(tmpString)
 				End If
 				
-				UBounder = 18
+				iStep = 18
 				RowKey = InStr(parse1, "AssocFolderEntryId")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))
@@ -153,14 +153,14 @@ Imports ElnetoShared
 					folderEntryIds.Add(tmpString)
 				End If
 				
-				UBounder = 20
+				iStep = 20
 				RowKey = InStr(parse1, "AssocFolderName")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))
 					eidCount = folderNames.Count
 					folderNames.Add(tmpString)
 				End If
-				UBounder = 22
+				iStep = 22
 				RowKey = InStr(parse1, "AssocStoreId")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))

@@ -60,41 +60,41 @@ Imports ElnetoShared
 		Dim collectionLength As Short
 		Dim newRow As Boolean
 		Dim folderCount As Short
-		Dim numberOfRows As Short
+		Dim iStep As Short
 		Dim folderEntryIds As Collection
 		Dim folderNames As Collection
 		Dim folderStoreIds As Collection
 		'UPGRADE_NOTE: Object keywordRow may not be destroyed until it is garbage collected.
 		keywordRow = Nothing
 		Keywords = ""
-		' numberOfRows is a step marker, not a count; its last value is reported in the error
+		' iStep is a step marker, not a count; its last value is reported in the error
 		' message to show where Load stopped.
-		numberOfRows = 2
+		iStep = 2
 		folderEntryIds = New Collection
 		folderNames = New Collection
 		folderStoreIds = New Collection
 		tmpRange = GetAllSettings(CYSUtil.YSUtil_GetAppTitle, "SentOrganizer")
 		If tmpRange Is Nothing Then tmpRange = New Object(-1, 1) {}
-		numberOfRows = 4
-		numberOfRows = 6
+		iStep = 4
+		iStep = 6
 		For i = 0 To UBound(tmpRange)
-			numberOfRows = 8
+			iStep = 8
 			parse1 = CStr(tmpRange(i, 0) & " = " & tmpRange(i, 1) & vbCrLf)
-			numberOfRows = 10
+			iStep = 10
 			RowKey = InStr(parse1, "Keyword")
 			If RowKey > 0 Then
-				numberOfRows = 12
+				iStep = 12
 				NumberKey = CStr(Left(parse1, RowKey - 1))
 				' Names without a numeric prefix are skipped instead of ending the load, for
 				' example a bare "Keywords" gives an empty prefix.
 				If Not IsNumeric(NumberKey) Then GoTo nextLine
 				Key = CInt(NumberKey)
-				numberOfRows = 14
+				iStep = 14
 				collectionLength = m_KeywordRowList.Count
 				If collectionLength = 0 Then
 					newRow = True
 				Else
-					numberOfRows = 16
+					iStep = 16
 					keywordRow = Find(Key)
 					If keywordRow Is Nothing Then
 						newRow = True
@@ -102,7 +102,7 @@ Imports ElnetoShared
 						newRow = False
 					End If
 				End If
-				numberOfRows = 18
+				iStep = 18
 				' Entries of one key must come together; the working collections are renewed only
 				' when a new key starts.
 				If newRow Then
@@ -112,7 +112,7 @@ Imports ElnetoShared
 					folderStoreIds = New Collection
 				End If
 				
-				numberOfRows = 20
+				iStep = 20
 				RowKey = InStr(CStr(tmpRange(i, 0)), "Keywords")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))
@@ -121,7 +121,7 @@ Imports ElnetoShared
 					Keywords = tmpString
 				End If
 				
-				numberOfRows = 26
+				iStep = 26
 				RowKey = InStr(parse1, "KeywordFolderCount")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))
@@ -129,7 +129,7 @@ Imports ElnetoShared
 					folderCount = CShort(tmpString)
 				End If
 				
-				numberOfRows = 28
+				iStep = 28
 				RowKey = InStr(parse1, "KeywordFolderEntryId")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))
@@ -137,7 +137,7 @@ Imports ElnetoShared
 					folderEntryIds.Add(tmpString)
 				End If
 				
-				numberOfRows = 30
+				iStep = 30
 				RowKey = InStr(parse1, "KeywordFolderName")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))
@@ -145,14 +145,14 @@ Imports ElnetoShared
 					folderNames.Add(tmpString)
 				End If
 				
-				numberOfRows = 32
+				iStep = 32
 				RowKey = InStr(parse1, "KeywordStoreId")
 				If RowKey <> 0 Then
 					tmpString = CStr(tmpRange(i, 1))
 					collectionLength = folderStoreIds.Count
 					folderStoreIds.Add(tmpString)
 				End If
-				numberOfRows = 34
+				iStep = 34
 				' Reassigned on every entry, so the row points at the current working collections;
 				' it is added to the list only once.
 				keywordRow.Keywords = Keywords
@@ -162,13 +162,13 @@ Imports ElnetoShared
 				keywordRow.FolderStoreIds = folderStoreIds
 				keywordRow.Key = Key
 				If newRow Then
-					numberOfRows = 36
+					iStep = 36
 					m_KeywordRowList.Add(keywordRow)
 				End If
 			End If
 nextLine: 
 		Next 
-		numberOfRows = 38
+		iStep = 38
 		'UPGRADE_NOTE: Object folderEntryIds may not be destroyed until it is garbage collected.
 		folderEntryIds = Nothing
 		'UPGRADE_NOTE: Object folderNames may not be destroyed until it is garbage collected.
@@ -180,7 +180,7 @@ nextLine:
 		
 Err: 
 		' Display a message to the user if errors are encountered.
-		CYSUtil.YSUtil_MsgBox("Error occurred at line " & CStr(numberOfRows) & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "SentOrganizer.CKeywordRows.Load")
+		CYSUtil.YSUtil_MsgBox("Error occurred at line " & CStr(iStep) & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "SentOrganizer.CKeywordRows.Load")
 	End Function
 	''' <summary>
 	''' Linear scan from position 1; returns the first matching row, or Nothing.
