@@ -32,17 +32,17 @@ ErrHandler:
         On Error GoTo errHandler
         Dim errNum As Integer
 
-        Dim olApp2010 As Object
+        Dim myRDOSession As Object
         Dim myMessage As Object = Nothing
 
         ' errNum records the last step reached and is shown in the error message.
         errNum = 2
-        olApp2010 = CreateObject("Redemption.RDOSession")
+        myRDOSession = CreateObject("Redemption.RDOSession")
         errNum = 4
         If Left(m_host.OutlookApplication.olVersion, 1) = "9" Then
-            olApp2010.Logon()
+            myRDOSession.Logon()
         Else
-            olApp2010.MAPIOBJECT = olApp.Session.MAPIOBJECT
+            myRDOSession.MAPIOBJECT = olApp.Session.MAPIOBJECT
         End If
         errNum = 6
         Dim sentItems As Outlook.Items = myFolder.Items
@@ -55,10 +55,10 @@ ErrHandler:
         If Not mySentItem Is Nothing Then
             ' This is only required for MS Outlook 2010.  Second parameter does not exist for older versions
             On Error Resume Next
-            myMessage = olApp2010.GetMessageFromID(mySentItem.EntryId)
+            myMessage = myRDOSession.GetMessageFromID(mySentItem.EntryId)
             If myMessage Is Nothing Then
                 Err.Clear()
-                myMessage = olApp2010.GetMessageFromID(mySentItem.EntryId, myFolder.StoreID)
+                myMessage = myRDOSession.GetMessageFromID(mySentItem.EntryId, myFolder.StoreID)
             End If
             Err.Clear()
             ' Reset error proc to previous error handler
@@ -80,7 +80,7 @@ ErrHandler:
         mySentItem = Nothing
         sentItems = Nothing
         myMessage = Nothing
-        olApp2010 = Nothing
+        myRDOSession = Nothing
         Exit Sub
 
 errHandler:
