@@ -562,23 +562,15 @@ CatchErr:
     End Sub
 
     Private Sub cboOrder1_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles cboOrder1.KeyDown
-        Dim KeyCode As Integer = eventArgs.KeyCode
-        Dim Shift As Integer = eventArgs.KeyData \ &H10000
         SetDirty()
     End Sub
     Private Sub cboOrder2_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles cboOrder2.KeyDown
-        Dim KeyCode As Integer = eventArgs.KeyCode
-        Dim Shift As Integer = eventArgs.KeyData \ &H10000
         SetDirty()
     End Sub
     Private Sub cboOrder3_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles cboOrder3.KeyDown
-        Dim KeyCode As Integer = eventArgs.KeyCode
-        Dim Shift As Integer = eventArgs.KeyData \ &H10000
         SetDirty()
     End Sub
     Private Sub cboOrder4_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles cboOrder4.KeyDown
-        Dim KeyCode As Integer = eventArgs.KeyCode
-        Dim Shift As Integer = eventArgs.KeyData \ &H10000
         SetDirty()
     End Sub
     Private Sub chkIgnoreCC_CheckStateChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles chkIgnoreCC.CheckStateChanged
