@@ -116,7 +116,7 @@ Friend Class frmOverrides
 		If Not olFolderItem Is Nothing Then
 			' Name is set before the ids. A failure partway through leaves the fields already
 			' assigned changed.
-			m_fromFolder1.Name = FolderPath((olFolderItem))
+			m_fromFolder1.Name = FolderPath(olFolderItem)
 			Me.txtFromOutlookFolder1.Text = m_fromFolder1.Name
 			m_fromFolder1.EntryId = olFolderItem.EntryID
 			m_fromFolder1.StoreId = olFolderItem.StoreID
@@ -148,7 +148,7 @@ PROC_ERR:
 		olNs = olApp.GetNamespace("MAPI")
 		olFolderItem = olNs.PickFolder
 		If Not olFolderItem Is Nothing Then
-			m_fromFolder2.Name = FolderPath((olFolderItem))
+			m_fromFolder2.Name = FolderPath(olFolderItem)
 			Me.txtFromOutlookFolder2.Text = m_fromFolder2.Name
 			m_fromFolder2.EntryId = olFolderItem.EntryID
 			m_fromFolder2.StoreId = olFolderItem.StoreID
@@ -180,7 +180,7 @@ PROC_ERR:
 		olNs = olApp.GetNamespace("MAPI")
 		olFolderItem = olNs.PickFolder
 		If Not olFolderItem Is Nothing Then
-			m_fromFolder3.Name = FolderPath((olFolderItem))
+			m_fromFolder3.Name = FolderPath(olFolderItem)
 			Me.txtFromOutlookFolder3.Text = m_fromFolder3.Name
 			m_fromFolder3.EntryId = olFolderItem.EntryID
 			m_fromFolder3.StoreId = olFolderItem.StoreID
@@ -212,7 +212,7 @@ PROC_ERR:
 		olNs = olApp.GetNamespace("MAPI")
 		olFolderItem = olNs.PickFolder
 		If Not olFolderItem Is Nothing Then
-			m_fromFolder4.Name = FolderPath((olFolderItem))
+			m_fromFolder4.Name = FolderPath(olFolderItem)
 			Me.txtFromOutlookFolder4.Text = m_fromFolder4.Name
 			m_fromFolder4.EntryId = olFolderItem.EntryID
 			m_fromFolder4.StoreId = olFolderItem.StoreID
@@ -244,7 +244,7 @@ PROC_ERR:
 		olNs = olApp.GetNamespace("MAPI")
 		olFolderItem = olNs.PickFolder
 		If Not olFolderItem Is Nothing Then
-			m_fromFolder5.Name = FolderPath((olFolderItem))
+			m_fromFolder5.Name = FolderPath(olFolderItem)
 			Me.txtFromOutlookFolder5.Text = m_fromFolder5.Name
 			m_fromFolder5.EntryId = olFolderItem.EntryID
 			m_fromFolder5.StoreId = olFolderItem.StoreID
