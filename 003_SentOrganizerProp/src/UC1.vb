@@ -888,9 +888,9 @@ CatchErr:
         Dim Dlg As frmKeyword
         ' Row 0 is the header, so nothing is edited unless a data row is selected.
         If grdKeywords.Row > 0 Then
-            Key = grdKeywords.TextMatrix(grdKeywords.Row, 0)
-            Folder = grdKeywords.TextMatrix(grdKeywords.Row, 2)
-            Keyword = grdKeywords.TextMatrix(grdKeywords.Row, 1)
+            Key = grdKeywords.TextMatrix(grdKeywords.Row, m_KeyCol)
+            Folder = grdKeywords.TextMatrix(grdKeywords.Row, m_FolderCol)
+            Keyword = grdKeywords.TextMatrix(grdKeywords.Row, m_ContactCol)
 
             Dlg = New frmKeyword
             Dlg.ShowMe(grdKeywords.Row, "EDIT", Key, Folder, Keyword)
@@ -908,9 +908,9 @@ CatchErr:
         Dim Contact As String
         Dim Dlg As frmAssociateContact
         If grdContacts.Row > 0 Then
-            Key = grdContacts.TextMatrix(grdContacts.Row, 0)
-            Folder = grdContacts.TextMatrix(grdContacts.Row, 2)
-            Contact = grdContacts.TextMatrix(grdContacts.Row, 1)
+            Key = grdContacts.TextMatrix(grdContacts.Row, m_KeyCol)
+            Folder = grdContacts.TextMatrix(grdContacts.Row, m_FolderCol)
+            Contact = grdContacts.TextMatrix(grdContacts.Row, m_ContactCol)
 
             Dlg = New frmAssociateContact
             Dlg.ShowMe(grdContacts.Row, "EDIT", Key, Folder, Contact)
@@ -940,7 +940,7 @@ CatchErr:
                 Index = grdKeywords.SelectedRow(Row - 1)
 
                 iStep = 8
-                KeyValue = grdKeywords.TextMatrix(Index, 0)
+                KeyValue = grdKeywords.TextMatrix(Index, m_KeyCol)
                 ' Each keyword rule keeps its settings under names prefixed with its key. For
                 ' example, key "7" owns "7Keywords" and "7KeywordFolderCount", plus
                 ' "7KeywordFolderName1", "7KeywordFolderEntryId1" and "7KeywordFolderStoreId1" for
@@ -998,11 +998,11 @@ CatchErr:
                 Index = grdContacts.SelectedRow(Row - 1)
 
                 iStep = 8
-                Key = grdContacts.TextMatrix(Index, 0)
+                Key = grdContacts.TextMatrix(Index, m_KeyCol)
                 iStep = 10
-                FolderList = grdContacts.TextMatrix(Index, 2)
+                FolderList = grdContacts.TextMatrix(Index, m_FolderCol)
                 iStep = 12
-                TagList = grdContacts.TextMatrix(Index, 1)
+                TagList = grdContacts.TextMatrix(Index, m_ContactCol)
                 ' Contact rules follow the same naming with "Assoc". Each contact has a name and a
                 ' tag, each folder has a name, entry id and store id, and both counts are stored.
                 ContactCount = GetSetting(YSUtil_GetAppTitle(), "SentOrganizer", Key & "AssocContactCount", 0)
