@@ -851,8 +851,8 @@ CatchErr:
         Index = grdKeywords.Rows
 
         Dlg = New frmKeyword
-        If Dlg.ShowMe(grdKeywords.Row, "ADD", KeyValue, Keyword, Folder) = True Then
-            grdKeywords.AddItem(KeyValue & vbTab & Folder & vbTab & Keyword)
+        If Dlg.ShowMe(grdKeywords.Row, "ADD", KeyValue, Folder, Keyword) = True Then
+            grdKeywords.AddItem(KeyValue & vbTab & Keyword & vbTab & Folder)
             grdKeywords.RowData(Index) = KeyValue
         End If
         Exit Sub
