@@ -55,7 +55,7 @@ Namespace SentItemsOrganizerShared
 	
 	Private Function PickOutlookFolders3(ByRef olApp As Outlook.Application, ByRef allowMultiFolder As Boolean, ByRef ioFoldersCollection As Collection, ByRef emailTo As String, ByRef emailSubject As String) As Boolean
 		
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		
 		' We need to make sure we don't allow another call
 		' to this routine until the current instance has shut
@@ -104,14 +104,14 @@ Namespace SentItemsOrganizerShared
 		
 		Exit Function
 		
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred at line " & LineNum & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.PickOutlookFolders3")
 		
 	End Function
 	
 	Private Function PickOutlookFolders4(ByRef olApp As Outlook.Application, ByRef allowMultiFolder As Boolean, ByRef ioFoldersCollection As Collection, ByRef emailTo As String, ByRef emailSubject As String) As Boolean
 		
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		
 		' We need to make sure we don't allow another call
 		' to this routine until the current instance has shut
@@ -157,7 +157,7 @@ L0:
 		PickOutlookFolders4 = OK
 		
 		Exit Function
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred at line " & LineNum & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.PickOutlookFolders4")
 
 	End Function
@@ -168,7 +168,7 @@ L0:
 	''' </summary>
 	Private Sub m_frmChooseOutlookFolders4_FoldersChosen(ByRef foldersSelected As Collection) Handles m_frmChooseOutlookFolders4.FoldersChosen
 
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		
 		Dim LineNum As Integer
 		
@@ -205,7 +205,7 @@ L0:
 		
 		Exit Sub
 		
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.FoldersChosen")
 
 	End Sub
@@ -226,7 +226,7 @@ L0:
 	
 	Public Function processOneSentItem(ByRef olItem As Object) As Boolean
 		
-		On Error GoTo L1
+		On Error GoTo ErrHandler
 		Dim OK As Boolean
 		Dim lineNum As Integer
 		Dim fromFolderName As String
@@ -412,8 +412,8 @@ L0:
 						
 						Err.Clear()
 						' This restores normal error handling, so errors after the lookups go to
-						' L1 again.
-						On Error GoTo L1
+						' ErrHandler again.
+						On Error GoTo ErrHandler
 						lineNum = 1210
 						weFoundOutlookAccountSentFolder = False
 						If Not rdoDefaultSharedFolder Is Nothing Then
@@ -579,7 +579,7 @@ L0:
 		
 		myPickOutlookFolders = Nothing
 		Exit Function
-L1: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred at line " & lineNum & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.ProcessOneSentItem")
 		Exit Function
 		
@@ -587,7 +587,7 @@ L1:
 	
 	Private Function ProcessOverrides(ByRef fromAccount As String, ByRef olItem As Object) As Boolean
 		
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		
 		Dim i As Integer
 		Dim lineNum As Integer
@@ -658,7 +658,7 @@ L1:
 		
 		Exit Function
 		
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred at line " & lineNum & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "SentOrganizer.ProcessOverrides")
 		Exit Function
 		
@@ -666,7 +666,7 @@ L0:
 
 	Private Sub ProcessQueuedItems()
 		
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		
 		Dim OK As Boolean
 		Dim toFolder As CFolder
@@ -702,7 +702,7 @@ L0:
 			' A deleted or unreachable item leaves olItem as Nothing and is skipped.
 			olItem = myOlApp.GetItemFromId(strEntryId)
 			Err.Clear()
-			On Error GoTo L0
+			On Error GoTo ErrHandler
 			
 			If olItem Is Nothing Then
 				WriteToLog("ProcessQueuedItems", "Warning: Failed to create item from queue...skipping")
@@ -748,7 +748,7 @@ L0:
 		iOFoldersCollection = Nothing
 		
 		Exit Sub
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred at line " & lineNum & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.ProcessQueuedItems")
 		Err.Clear()
 		
@@ -767,7 +767,7 @@ L0:
 		' is filed in the user's defined folder
 		'---------------------------------------------------------------------
 		
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		
 		Dim curStr As String
 		Dim oneRegSection As Object
@@ -829,7 +829,7 @@ L0:
 		ScanForKeywords = OK
 		Exit Function
 		
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.ScanForKeywords")
 		
 	End Function
@@ -846,7 +846,7 @@ L0:
 	'
 	Private Function FindRegularExpressionMatch(ByRef findIn As String, ByRef pattern As String) As Integer
 		
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		
 		Dim reg As System.Text.RegularExpressions.Regex
 		Dim numMatches As Integer
@@ -870,7 +870,7 @@ L0:
 		End If
 		FindRegularExpressionMatch = numMatches
 		Exit Function
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.FindRegularExpressionMatch")
 		Err.Clear()
 		YSUtil_MsgBox("Continuing...", MsgBoxResult.Ok, "SentOrganizer.FindRegularExpressionMatch")
@@ -983,7 +983,7 @@ L0:
 	
 	Private Function KeywordsMoveToFolder(ByRef Key As String, ByRef olItem As Object) As Boolean
 		
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		
 		Dim strEntryId As String
 		Dim folderCount As Short
@@ -1004,13 +1004,13 @@ L0:
 			KeywordsMoveToFolder = MoveIt(olItem, strEntryId, strStoreId, "KeywordsMoveToFolder")
 		Next i
 		Exit Function
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred at line " & lineNum & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.KeywordsMoveToFolder")
 	End Function
 	
 	Private Function LookForContacts(ByRef olItem As Object) As Boolean
 		
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		
 		Dim oneRegSection As Object
 		Dim toDisplayName As String
@@ -1149,13 +1149,13 @@ L0:
 		
 		LookForContacts = matchMail
 		Exit Function
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred at line " & lineNum & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.LookForContacts")
 	End Function
 	
 	Private Function GetRecipientSMTPAddress(ByRef safeRecip As Redemption.SafeRecipient) As String
 		
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		
 		Dim lineNum As Integer
 		Dim RetStr As String
@@ -1190,13 +1190,13 @@ L0:
 		oAddressEntry = Nothing
 		GetRecipientSMTPAddress = RetStr
 		Exit Function
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred at line " & lineNum & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.GetRecipientSMTPAddress")
 	End Function
 	
 	Private Function ContactMoveToFolder(ByRef Key As String, ByRef olItem As Object, ByRef firstTime As Boolean) As Boolean
 		
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		
 		Dim strEntryId As String
 		Dim strStoreId As String
@@ -1215,13 +1215,13 @@ L0:
 			ContactMoveToFolder = MoveIt(olItem, strEntryId, strStoreId, "ContactMoveToFolder")
 		Next i
 		Exit Function
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred at line " & lineNum & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.ContactMoveToFolder")
 	End Function
 	
 	Public Function MoveIt(ByRef olItem As Object, ByVal olToFolderEntryId As String, ByVal olToFolderStoreId As String, ByVal whoMovedIt As String) As Boolean
 		
-		On Error GoTo L0
+		On Error GoTo ErrHandler
 		
 		Dim myRDOSession As Redemption.RDOSession
 		Dim rdomailItem As Redemption.RDOMail
@@ -1280,7 +1280,7 @@ L0:
 		myRDOFolder = Nothing
 		olNameSpace = Nothing
 		Exit Function
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred at line " & lineNum & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.MoveIt")
 		YSUtil_MsgBox("Error information: " & whoMovedIt, MsgBoxResult.Ok, "SentOrganizer.MoveIt")
 		myRDOSession = Nothing
@@ -1338,7 +1338,7 @@ L0:
 		RawMove = True
 		Exit Function
 
-L0: 
+ErrHandler: 
 		YSUtil_MsgBox("Error occurred at line " & lineNum & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.RawMove")
 		RawMove = False
 	End Function

@@ -174,7 +174,7 @@ Public Class frmChooseOutlookFolders2
         m_folderList = Nothing
     End Sub
     Private Function TwipsToPixelsX(ByVal Twips As Integer) As Integer
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim g As Graphics
         TwipsToPixelsX = 0
         g = Me.CreateGraphics
@@ -183,7 +183,7 @@ Public Class frmChooseOutlookFolders2
         TwipsToPixelsX = CInt(Twips * g.DpiX / 1440)
         g.Dispose()
         Exit Function
-L0:
+ErrHandler:
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.TwipsToPixelsX")
         CYSUtil.YSUtil_MsgBox("Twips: " & Twips, MsgBoxResult.Ok, "SentOrganizer.TwipsToPixelsX")
     End Function
@@ -233,7 +233,7 @@ L0:
     '
     'UPGRADE_WARNING: Event cmdNewFolder.Click may fire when form is initialized.
     Private Sub cmdNewFolder_Click(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles cmdNewFolder.Click
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim iErrorNumber As Integer = 2
         Dim iPstLevel As Integer
         Dim node As TreeNode
@@ -303,7 +303,7 @@ L0:
         parentFolder = Nothing
         cfTemp = Nothing
         Exit Sub
-L0:
+ErrHandler:
         CYSUtil.YSUtil_MsgBox("Error occurred at line " & CStr(iErrorNumber) & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.NewFolder")
     End Sub
     '
@@ -339,7 +339,7 @@ L0:
     '   Use Outlook native folder picker...
     '
     Private Function NativePickFolder() As Boolean
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim folder As Outlook.MAPIFolder
 
         NativePickFolder = False
@@ -359,13 +359,13 @@ L0:
             NativePickFolder = True
         End If
         Exit Function
-L0:
+ErrHandler:
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.NativePickFolder")
     End Function
 
     Public Function ShowIt() As Boolean
         Dim iInforceNumber As Integer
-        On Error GoTo L0
+        On Error GoTo ErrHandler
 
         ' Per-call flags are reset here. The tree and m_lastFolderChosen are not reset, because
         ' the form instance is reused. ShowIt returns False on Cancel, on a failed Show, on an
@@ -597,7 +597,7 @@ L0:
             Exit Function
         End If
 
-        On Error GoTo L0
+        On Error GoTo ErrHandler
 
         ' ShowIt shows the form modeless and then blocks here, pumping messages and sleeping 250
         ' ms per pass, until OK, Cancel, Delete, a tree double-click or an MRU double-click clears
@@ -778,7 +778,7 @@ L0:
             End If
         End If
         Exit Function
-L0:
+ErrHandler:
         System.Windows.Forms.Cursor.Current = Cursors.Default
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "SharedModules.ChooseOutlookFolders")
         ShowIt = False
@@ -791,7 +791,7 @@ L0:
     Private Sub GetFolderNames(ByRef olFolders As Outlook.Folders, Optional ByRef parent As TreeNode = Nothing)
         ' Adds olFolders under parent, or as root nodes when parent is Nothing. It
         ' recurses until m_masterLevel is reached. Root nodes are level 1.
-        On Error GoTo L0
+        On Error GoTo ErrHandler
 
         Dim iErrorNumber As Integer
         Dim iWot As Integer
@@ -856,7 +856,7 @@ L0:
                     entryId = tempFolder.EntryID
                     Err.Clear()
                     iErrorNumber = 16
-                    On Error GoTo L0
+                    On Error GoTo ErrHandler
 
                     If Not NodeExists(entryId) Then
                         iErrorNumber = 18
@@ -880,14 +880,14 @@ L0:
         iWot = iWot - 1
         System.Windows.Forms.Cursor.Current = Cursors.Default
         Exit Sub
-L0:
+ErrHandler:
         iWot = iWot - 1
         System.Windows.Forms.Cursor.Current = Cursors.Default
         CYSUtil.YSUtil_MsgBox("Error occurred at line " & CStr(iErrorNumber) & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.GetFolderNames")
         Err.Clear()
     End Sub
     Private Function NodeExists(ByRef folderEntryId As String) As Boolean
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         ' An empty ID counts as present, so callers skip folders they could not identify.
         If folderEntryId = "" Then
             NodeExists = True
@@ -905,7 +905,7 @@ L0:
             node = Nothing
         Next
         Exit Function
-L0:
+ErrHandler:
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.NodeExists")
     End Function
     'UPGRADE_WARNING: Event TreeView1.AfterExpand may fire when form is initialized.
@@ -913,7 +913,7 @@ L0:
         Dim inNode As TreeNode
         Dim i As Integer
         inNode = eventArgs.Node
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         '
         'If there are children, set current node to their parents so they can be added on expand....
         '
@@ -932,7 +932,7 @@ L0:
         TreeView1.Sort()
         cfTemp = Nothing
         Exit Sub
-L0:
+ErrHandler:
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.Expand")
         Err.Clear()
     End Sub
@@ -942,7 +942,7 @@ L0:
         Dim child As TreeNode
         Dim i As Integer
         inNode = eventArgs.Node
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         '
         '   Follow the tree all the way down to check / uncheck
         '   the checkboxes underneath the box that was checked / unchecked...
@@ -963,7 +963,7 @@ L0:
             End If
         End If
         Exit Sub
-L0:
+ErrHandler:
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.NodeCheck")
         Err.Clear()
     End Sub
@@ -986,7 +986,7 @@ L0:
     '       are checked
     Private Function AllChildrenChecked(ByRef rootNode As TreeNode) As Boolean
         '
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         '
         Dim nodeTemp As TreeNode
         Dim allChecked As Boolean
@@ -1011,14 +1011,14 @@ L0:
         End While
         AllChildrenChecked = allChecked
         Exit Function
-L0:
+ErrHandler:
         CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.AllChildrenChecked")
     End Function
     '
     '	Put in a list of all the children under the rootFolder
     '
     Private Sub EnumerateAllChildrenIntoList(ByRef rootFolder As Outlook.MAPIFolder)
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim myFolder As Outlook.MAPIFolder
         Dim i As Integer
         ' Appends every subfolder of rootFolder depth first, each parent before its children. An
@@ -1046,7 +1046,7 @@ L0:
             myFolder = Nothing
         Next
         Exit Sub
-L0:
+ErrHandler:
     End Sub
     '
     '   Get Outlook folder

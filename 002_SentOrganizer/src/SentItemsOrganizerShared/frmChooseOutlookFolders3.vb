@@ -191,14 +191,14 @@ Public Class frmChooseOutlookFolders3
     ''' </summary>
     Private Function TwipsToPixelsX(ByVal Twips As Integer) As Integer
         'This function converts Twips to pixels from the X axis. 
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim Pixels As Integer = 0      'Do not replace the 0 - it is here so we can change value in debugger to see alternative value
         Dim g As System.Drawing.Graphics = CreateGraphics()
         ' Example: 1440 twips is one inch, so at 96 DPI the result is 96 pixels.
         Pixels = CSng(Twips * g.DpiX / 1440)
         g.Dispose()
         Return Pixels
-L0:
+ErrHandler:
         Call YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.TwipsToPixelsX")
         Call YSUtil_MsgBox("Twips: " & CStr(Twips), MsgBoxResult.Ok, "SentOrganizer.TwipsToPixelsX")
     End Function
@@ -261,7 +261,7 @@ L0:
     End Sub
 
     Private Sub cmdNewFolder_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdNewFolder.Click
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim lineNumber As Integer = 2
         Dim myNode As TreeNode
         Dim imageKey As String
@@ -335,7 +335,7 @@ L0:
         myBaseFolder = Nothing
         mySession = Nothing
         Exit Sub
-L0:
+ErrHandler:
         Call YSUtil_MsgBox("Error occurred at line " & CStr(lineNumber) & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.NewFolder")
     End Sub
 
@@ -359,7 +359,7 @@ L0:
     ''' m_folderList is left as it was.
     ''' </summary>
     Private Function NativePickFolder() As Boolean
-        On Error GoTo L0
+        On Error GoTo ErrHandler
 
         Dim x As Microsoft.Office.Interop.Outlook.MAPIFolder        'Holds found folder
         Dim f As CFolder
@@ -378,7 +378,7 @@ L0:
         End If
 
         Exit Function
-L0:
+ErrHandler:
         Call YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.NativePickFolder")
     End Function
 
@@ -388,7 +388,7 @@ L0:
     ''' when the form cannot be shown, and True otherwise.
     ''' </summary>
     Public Function ShowIt() As Boolean
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim lineNumber As Integer = 2
         Dim bFlushCache As Boolean
         Dim useNot As Integer
@@ -580,7 +580,7 @@ L0:
                     Me.Hide()
                     ShowIt = False
                 Else
-                    On Error GoTo L0
+                    On Error GoTo ErrHandler
                     lineNumber = 30
                     ' DoEvents lets the button, tree and MRU handlers run. Sleep keeps the loop
                     ' from spinning. The caller does not get control back until one of those
@@ -722,7 +722,7 @@ L0:
             End If
         End If
         Exit Function
-L0:
+ErrHandler:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Call YSUtil_MsgBox("Error occurred at line " & CStr(lineNumber) & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "frmChooseOutlookFolders3.ChooseOutlookFolders")
         ShowIt = False
@@ -735,7 +735,7 @@ L0:
     ''' is only ever loaded one level ahead.
     ''' </summary>
     Private Sub GetFolderNames(ByRef myBaseRDOParentFolder As Redemption.RDOFolder, Optional ByRef storeName As String = "", Optional ByRef parent As TreeNode = Nothing)
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim i As Integer
         Dim folderEntryId As String
         Dim folderStoreId As String
@@ -859,7 +859,7 @@ L0:
         baseFolders = Nothing
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Exit Sub
-L0:
+ErrHandler:
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
         Call YSUtil_MsgBox("Error occurred at line " & CStr(lineNumber) & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.GetFolderNames")
         Err.Clear()
@@ -872,7 +872,7 @@ L0:
     ''' walking up the parents. Objects that are not folders return just their name.
     ''' </summary>
     Private Function folderPath(ByRef olFolderItem As Redemption.RDOFolder) As String
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim localPath As String
         folderPath = olFolderItem.Name
         If olFolderItem.Class = Microsoft.Office.Interop.Outlook.OlObjectClass.olFolder Then
@@ -890,7 +890,7 @@ L0:
             Exit Function
         End If
         Exit Function
-L0:
+ErrHandler:
         Call YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.FolderPath")
         Call YSUtil_MsgBox("Type: " & OutlookTypeName(olFolderItem), MsgBoxResult.Ok, "SentOrganizer.FolderPath")
         Call Err.Clear()
@@ -901,7 +901,7 @@ L0:
     ''' TreeView1.Nodes.
     ''' </summary>
     Private Function NodeExists(ByRef folderEntryId As String) As Boolean
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim node As TreeNode
         Dim ans As Boolean
         Dim i As Integer
@@ -922,7 +922,7 @@ L0:
         Next
         NodeExists = ans
         Exit Function
-L0:
+ErrHandler:
         Call YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, 0, "ChooseOutlookFolders.NodeExists")
     End Function
     ''' <summary>
@@ -932,7 +932,7 @@ L0:
     Private Sub TreeView1_AfterExpand(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterExpand
 
         Dim NewNode As System.Windows.Forms.TreeNode = eventArgs.Node
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim gotOne As Boolean
         Dim myFolder As Redemption.RDOFolder
         gotOne = False
@@ -959,7 +959,7 @@ L0:
             myFolder = Nothing
         End If
         Exit Sub
-L0:
+ErrHandler:
         Call YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.Expand")
         Call Err.Clear()
     End Sub
@@ -970,7 +970,7 @@ L0:
     ''' </summary>
     Private Sub TreeView1_AfterCheck(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterCheck
         Dim NewNode As System.Windows.Forms.TreeNode = eventArgs.Node
-        On Error GoTo L0
+        On Error GoTo ErrHandler
 
         Dim secondNode As TreeNode
         Dim j As Integer
@@ -987,7 +987,7 @@ L0:
             End If
         End If
         Exit Sub
-L0:
+ErrHandler:
         Call YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.NodeCheck")
         Call Err.Clear()
     End Sub
@@ -995,7 +995,7 @@ L0:
     ''' A node with no children returns True. The search stops at the first unchecked descendant.
     ''' </summary>
     Private Function AllChildrenChecked(ByRef rootNode As TreeNode) As Boolean
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         'Recursive function that tells whether all subfolders of the given one are checked
         Dim firstChildNode As TreeNode
         firstChildNode = rootNode.FirstNode
@@ -1017,7 +1017,7 @@ L0:
         End While
         AllChildrenChecked = childrenChecked
         Exit Function
-L0:
+ErrHandler:
         Call YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "ChooseOutlookFolders.AllChildrenChecked")
     End Function
     ''' <summary>
@@ -1025,7 +1025,7 @@ L0:
     ''' ends the loop silently, leaving the entries already added.
     ''' </summary>
     Private Sub EnumerateAllChildrenIntoList(ByRef rootFolder As Redemption.RDOFolder)
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim tn As Integer
         Dim thisFolder As Redemption.RDOFolder
         Dim f As CFolder
@@ -1042,7 +1042,7 @@ L0:
             thisFolder = Nothing
         Next tn
 
-L0:
+ErrHandler:
     End Sub
     ''' <summary>
     ''' Tries the EntryID alone first, then with the StoreID. Errors are swallowed, so the result is
@@ -1084,7 +1084,7 @@ L0:
     ''' node matches.
     ''' </summary>
     Private Function FindNodeAtPath(ByRef givenPath As String) As TreeNode
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim item As TreeNode = Nothing
         Dim foundNode As TreeNode
         Dim thisNode As TreeNode
@@ -1112,7 +1112,7 @@ L0:
             thisNode = Nothing
         Next
         Return item
-L0:
+ErrHandler:
         Call YSUtil_MsgBox("Error occurred searching for '" & givenPath & "' .  Reason: " & Err.Description, MsgBoxResult.Ok, "FindNodeAtPath")
         Return item
     End Function
@@ -1123,7 +1123,7 @@ L0:
     ''' name is tried.
     ''' </summary>
     Private Function FetchNode(ByRef lookForFolderNames() As String, ByRef lookForFolderNamesIndex As Integer, ByRef startingFromNode As TreeNode) As TreeNode
-        On Error GoTo L0
+        On Error GoTo ErrHandler
         Dim foundThisOne As Boolean = False
         Dim childNode As TreeNode
         Dim item As TreeNode = Nothing
@@ -1168,7 +1168,7 @@ L0:
 
         childNode = Nothing
         Return item
-L0:
+ErrHandler:
         Call YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "SentOrganizer.FetchNode")
         Return item
     End Function
