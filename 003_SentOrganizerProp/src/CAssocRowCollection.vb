@@ -50,7 +50,7 @@ Imports ElnetoShared
 	End Function
 	
 	Public Function Load() As Boolean
-		On Error GoTo Err
+		On Error GoTo ErrHandler
 		Dim associateRow As CAssociateRow
 		Dim contactNames As Collection
 		Dim numberOfContacts As Integer
@@ -198,7 +198,7 @@ Imports ElnetoShared
 		Load = True
 		Exit Function
 		
-Err: 
+ErrHandler: 
 		' Display a message to the user if errors are encountered.
 		CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "SentOrganizer.CAssociateRows.Load")
 		'UPGRADE_NOTE: Object associateRow may not be destroyed until it is garbage collected.
@@ -210,7 +210,7 @@ Err:
 	''' matches or after an error is shown.
 	''' </summary>
 	Public Function Find(ByRef Key As Integer) As CAssociateRow
-		On Error GoTo Err
+		On Error GoTo ErrHandler
 		
 		Dim scanIndex As Short
 		Dim scanAssociateRow As CAssociateRow
@@ -231,7 +231,7 @@ Err:
 		Find = resultAssociateRow
 		Exit Function
 		
-Err: 
+ErrHandler: 
 		CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "SentOrganizer.CAssocRowCollection.Find")
 		'UPGRADE_NOTE: Object scanAssociateRow may not be destroyed until it is garbage collected.
 		scanAssociateRow = Nothing

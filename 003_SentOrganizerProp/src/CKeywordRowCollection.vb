@@ -47,7 +47,7 @@ Imports ElnetoShared
 	End Function
 	
 	Public Function Load() As Boolean
-		On Error GoTo Err
+		On Error GoTo ErrHandler
 		Dim keywordRow As CKeywordRow
 		Dim tmpString As String
 		Dim tmpRange As Object
@@ -178,7 +178,7 @@ nextLine:
 		Load = True
 		Exit Function
 		
-Err: 
+ErrHandler: 
 		' Display a message to the user if errors are encountered.
 		CYSUtil.YSUtil_MsgBox("Error occurred at line " & CStr(iStep) & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "SentOrganizer.CKeywordRows.Load")
 	End Function
@@ -186,7 +186,7 @@ Err:
 	''' Linear scan from position 1; returns the first matching row, or Nothing.
 	''' </summary>
 	Public Function Find(ByRef key As Integer) As CKeywordRow
-		On Error GoTo Err
+		On Error GoTo ErrHandler
 		
 		Dim scanIndex As Short
 		Dim scanKeywordRow As CKeywordRow
@@ -207,7 +207,7 @@ Err:
 		Find = resultKeywordRow
 		Exit Function
 		
-Err: 
+ErrHandler: 
 		CYSUtil.YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "SentOrganizer.CKeywordRowCollection.Find")
 		'UPGRADE_NOTE: Object scanKeywordRow may not be destroyed until it is garbage collected.
 		scanKeywordRow = Nothing
