@@ -84,7 +84,7 @@ Imports ElnetoShared
 			RowKey = InStr(parse1, "Keyword")
 			If RowKey > 0 Then
 				iStep = 12
-				NumberKey = CStr(Left(parse1, RowKey - 1))
+				NumberKey = Left(parse1, RowKey - 1)
 				' Names without a numeric prefix are skipped instead of ending the load, for
 				' example a bare "Keywords" gives an empty prefix.
 				If Not IsNumeric(NumberKey) Then GoTo nextLine

@@ -319,7 +319,7 @@ ErrHandler:
                 ' Finds the parent again by its EntryID key across the whole tree. The new node
                 ' follows the tree rule: key is the EntryID, Tag is the StoreID.
                 myNode = TreeView1.Nodes.Find(m_node.Name, True)(0).Nodes.Add(newEntryId, myNewFolder.Name, imageKey)
-                myNode.Tag = CStr(myNewFolder.StoreID)
+                myNode.Tag = myNewFolder.StoreID
                 lineNumber = 10
                 TreeView1.SelectedNode = myNode
                 myNode.EnsureVisible()
